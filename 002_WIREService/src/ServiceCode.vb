@@ -217,11 +217,11 @@ Public Class ServiceCode
 
         iCount = sTempFileName.Length
 
-        ' The loop walks back from the end until it reaches the last backslash, or index 1 if
-        ' there is none. iCount ends on that backslash and iMove counts it plus everything after
-        ' it. For "C:\Temp\tmp1A.tmp" (length 17) this gives iCount 7 and iMove 10, so Remove
-        ' leaves "C:\Temp".
-        While Not (sTempLetter = "\" Or iCount = 1)
+        ' The loop walks back from the end until it reaches the last directory separator ("\"
+        ' on Windows, "/" on Linux), or index 1 if there is none. iCount ends on that separator
+        ' and iMove counts it plus everything after it. For "C:\Temp\tmp1A.tmp" (length 17)
+        ' this gives iCount 7 and iMove 10, so Remove leaves "C:\Temp".
+        While Not (sTempLetter = Path.DirectorySeparatorChar Or iCount = 1)
             iCount = iCount - 1
             sTempLetter = sTempFileName.Substring(iCount, 1)
             iMove = iMove + 1

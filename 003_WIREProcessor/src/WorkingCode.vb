@@ -252,10 +252,11 @@ Module WorkingCode
         sFileNamePath = My.Computer.FileSystem.GetTempFileName
         Dim iLength As Integer = sFileNamePath.Length
 
-        ' Walks back from the end to the last backslash. For "C:\Temp\tmp1A.tmp" (17
-        ' characters) the loop stops with iLength = 7 and i = 10, and Remove(7, 10) leaves
-        ' "C:\Temp". That is why the log name is appended with its own backslash.
-        Do Until sSearch = "\" Or iLength = 1
+        ' Walks back from the end to the last directory separator ("\" on Windows, "/" on
+        ' Linux). For "C:\Temp\tmp1A.tmp" (17 characters) the loop stops with iLength = 7 and
+        ' i = 10, and Remove(7, 10) leaves "C:\Temp". That is why the log name is appended with
+        ' its own backslash.
+        Do Until sSearch = Path.DirectorySeparatorChar Or iLength = 1
             iLength -= 1
             sSearch = sFileNamePath.Substring(iLength, 1)
             i += 1
@@ -367,6 +368,8 @@ Module WorkingCode
             Call AddProcLine("...Process: " & gsCurrentProcess, 1)
         Catch ex As Exception
             gsCurrentProcess = "1"
+            ' Without a /PROC value no log path was set, so it is looked up again for process 1.
+            Call GetLogFilePath()
             Call AddProcLine("Error: " & ex.Message, 3)
         End Try
     End Sub

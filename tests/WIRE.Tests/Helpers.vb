@@ -1,0 +1,127 @@
+Imports System.IO
+Imports System.Xml
+Imports Microsoft.Win32
+Imports Xunit
+
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
+''' <summary>
+''' What the tests share: the install layout the build leaves, a run of one of the programs as a
+''' user starts it, and the registry (MONO_REGISTRY_PATH, set by tests/run.sh) as the programs leave it.
+''' </summary>
+Public Module Helpers
+    Public Const WIREKey As String = "Software\Ralrato\Warranty Information Reporting Enterprise"
+
+    Public ReadOnly Property RepoRoot As String
+        Get
+            Dim sDir As String = AppDomain.CurrentDomain.BaseDirectory
+            Do Until Directory.Exists(Path.Combine(sDir, "stubs"))
+                sDir = Path.GetDirectoryName(sDir.TrimEnd("/"c))
+            Loop
+            Return sDir
+        End Get
+    End Property
+
+    Public ReadOnly Property BinDir As String
+        Get
+            Return Path.Combine(RepoRoot, "WIRE", "bin")
+        End Get
+    End Property
+
+    ''' <summary>A new empty folder for one test.</summary>
+    Public Function NewFolder() As String
+        Dim sDir As String = Path.Combine(Path.GetTempPath, "wiretest-" & Guid.NewGuid.ToString("N").Substring(0, 8))
+        Directory.CreateDirectory(sDir)
+        Return sDir
+    End Function
+
+    ''' <summary>
+    ''' Runs a program as a user does from a shell, each argument kept whole, with MONO_IOMAP=all and
+    ''' TMPDIR set to sTemp. Returns the exit code.
+    ''' </summary>
+    Public Function Run(sExe As String, sTemp As String, ParamArray asArgs As String()) As Integer
+        Dim oInfo As New ProcessStartInfo(If(sExe.EndsWith(".exe"), "mono", sExe))
+        Dim asAll As New List(Of String)(asArgs)
+        If sExe.EndsWith(".exe") Then asAll.Insert(0, sExe)
+        oInfo.Arguments = String.Join(" ", asAll.Select(Function(s) "'" & s.Replace("'", "'\''") & "'"))
+        oInfo.UseShellExecute = False
+        oInfo.EnvironmentVariables("MONO_IOMAP") = "all"
+        oInfo.EnvironmentVariables("TMPDIR") = sTemp
+        Using oProcess As Process = Process.Start(oInfo)
+            If Not oProcess.WaitForExit(120000) Then oProcess.Kill()
+            Return oProcess.ExitCode
+        End Using
+    End Function
+
+    ''' <summary>Waits up to iSeconds for a condition to hold.</summary>
+    Public Function WaitFor(fCondition As Func(Of Boolean), Optional iSeconds As Integer = 60) As Boolean
+        Dim dEnd As Date = Now.AddSeconds(iSeconds)
+        Do Until Now > dEnd
+            Try
+                If fCondition() Then Return True
+            Catch ex As IOException
+            End Try
+            Threading.Thread.Sleep(250)
+        Loop
+        Return False
+    End Function
+
+    ''' <summary>
+    ''' Starts WIREService.exe under mono-service as the README does, in the foreground so that the
+    ''' test holds the process; its PID is in sTemp/service.lock.
+    ''' </summary>
+    Public Function StartService(sTemp As String) As Process
+        Dim oInfo As New ProcessStartInfo("mono-service", "--no-daemon '-l:" & Path.Combine(sTemp, "service.lock") & "' '" & Path.Combine(BinDir, "WIREService.exe") & "'")
+        oInfo.UseShellExecute = False
+        oInfo.EnvironmentVariables("MONO_IOMAP") = "all"
+        oInfo.EnvironmentVariables("TMPDIR") = sTemp
+        Return Process.Start(oInfo)
+    End Function
+
+    ''' <summary>Stops the service as the README does: SIGTERM to the PID in its lock file.</summary>
+    Public Sub StopService(oService As Process, sTemp As String)
+        Run("kill", sTemp, File.ReadAllText(Path.Combine(sTemp, "service.lock")).Trim)
+        If Not oService.WaitForExit(30000) Then oService.Kill()
+    End Sub
+
+    ''' <summary>The message texts of a CM-format log, in order.</summary>
+    Public Function LogLines(sLog As String) As List(Of String)
+        Dim oLines As New List(Of String)
+        For Each sLine As String In File.ReadAllLines(sLog)
+            If sLine.StartsWith("<![LOG[") Then oLines.Add(sLine.Substring(7, sLine.IndexOf("]LOG]!>") - 7))
+        Next
+        Return oLines
+    End Function
+
+    ''' <summary>Writes values under HKLM\sKey and saves them at once for the programs to read.</summary>
+    Public Sub SetValues(sKey As String, ParamArray aoPairs As Object())
+        Using oKey As RegistryKey = Registry.LocalMachine.CreateSubKey(sKey)
+            For i As Integer = 0 To aoPairs.Length - 1 Step 2
+                oKey.SetValue(CStr(aoPairs(i)), aoPairs(i + 1))
+            Next
+            oKey.Flush()
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' A value as another process left it: read from the registry's values.xml, since this process
+    ''' keeps its own copy of keys it has opened.
+    ''' </summary>
+    Public Function ReadValue(sKey As String, sName As String) As String
+        Dim sFile As String = Path.Combine(Environment.GetEnvironmentVariable("MONO_REGISTRY_PATH"), "LocalMachine", sKey.Replace("\", "/").ToLower, "values.xml")
+        If Not File.Exists(sFile) Then Return Nothing
+        Dim oDoc As New XmlDocument
+        oDoc.Load(sFile)
+        Dim oNode As XmlNode = oDoc.SelectSingleNode("/values/value[@name='" & sName & "']")
+        Return If(oNode Is Nothing, Nothing, oNode.InnerText)
+    End Function
+
+    ''' <summary>Removes what a test left in the registry under HKLM\Software.</summary>
+    Public Sub ClearRegistry(ParamArray asKeys As String())
+        For Each sKey As String In asKeys
+            Registry.LocalMachine.DeleteSubKeyTree(sKey, False)
+            Dim sDir As String = Path.Combine(Environment.GetEnvironmentVariable("MONO_REGISTRY_PATH"), "LocalMachine", sKey.Replace("\", "/").ToLower)
+            If Directory.Exists(sDir) Then Directory.Delete(sDir, True)
+        Next
+    End Sub
+End Module
