@@ -398,8 +398,8 @@ Module WorkingCode
     ''' /TEMPFILE"C:\Data\in.txt". Any character between the name and the opening quote, such as
     ''' a colon or a space, becomes part of the collected name, so the match fails and "" is
     ''' returned. sSwitch must be passed in upper case and without the slash, because only the
-    ''' collected name is upper-cased. A '/' inside a value restarts switch scanning and drops
-    ''' what was collected. A value with no closing quote also gives "".
+    ''' collected name is upper-cased. A '/' inside the value being read is kept, so a Linux path
+    ''' such as /TEMPFILE"/tmp/in.txt" reads whole. A value with no closing quote gives "".
     ''' </summary>
     Function ReadInfofromCommandLine(ByVal sSwitch As String)
         'Used to retrieve information that was passed to the script along on the command line
@@ -421,8 +421,8 @@ Module WorkingCode
             For i = 0 To sProgramLine.Length - 1
                 'put the current character in the sCurent variable
                 sCurrentLetter = sProgramLine.Substring(i, 1)
-                'If this is the beginning of the Switch Flag and set the search to true
-                If sCurrentLetter = "/" Then
+                'If this is the beginning of the Switch Flag and set the search to true (not inside the value being read)
+                If sCurrentLetter = "/" And bInfoFound = False Then
                     sSwitchFound = True
                     sCurrentWord = ""
                 ElseIf sCurrentLetter = """" And sSwitchFound = True Then
