@@ -121,7 +121,7 @@ Public Class ProcessorTests
     End Sub
 
     ''' <summary>
-    ''' The http clients go through tinyproxy (started by tests/run.sh on 127.0.0.1:8888, basic
+    ''' The http clients go through tinyproxy (started by tests/run.sh on 127.0.0.1:8899, basic
     ''' authentication wireuser/wirepass) with the password the config holds encrypted. The service
     ''' is named by this computer's name, as a request to localhost never goes through a proxy.
     ''' </summary>
@@ -131,7 +131,7 @@ Public Class ProcessorTests
     Public Sub ProxyCarriesTheDecryptedPassword(sPassword As String, iExit As Integer)
         Dim oWorkingCode As Type = Reflection.Assembly.LoadFrom(Path.Combine(BinDir, "WIREProcessor.exe")).GetType("WIREProcessor.WorkingCode")
         Dim sEncrypted As String = CStr(oWorkingCode.GetMethod("EncryptString128Bit").Invoke(Nothing, {sPassword, "<PROXY_PASSWORD_KEY>"}))
-        Dim sExe As String = Install("SecurityType", "http", "WIREProcessor_WIRO_https_WIRE_Service", "http://" & Environment.MachineName & ":8085/WIRO/WIRE_Service.svc", "ProxyURL", "http://127.0.0.1:8888", "ProxyUser", "wireuser", "ProxyPassword", sEncrypted)
+        Dim sExe As String = Install("SecurityType", "http", "WIREProcessor_WIRO_https_WIRE_Service", "http://" & Environment.MachineName & ":8085/WIRO/WIRE_Service.svc", "ProxyURL", "http://127.0.0.1:8899", "ProxyUser", "wireuser", "ProxyPassword", sEncrypted)
         Dim sFile As String = DeviceFile("LENOVO", "PF1ABCDE")
         Assert.Equal(iExit, Run(sExe, msTemp, "/TEMPFILE""" & sFile & """", "/PROC""1"""))
         Assert.Contains("...Proxy Password detected.", LogLines)
