@@ -11,7 +11,9 @@ trap 'kill $(jobs -p) 2>/dev/null' EXIT
 mono stubs/WarrantyService/bin/Debug/net48/WarrantyService.exe > "$work/warranty.log" 2>&1 &
 printf 'User nobody\nGroup nogroup\nPort 8899\nListen 127.0.0.1\nLogLevel Info\nBasicAuth wireuser wirepass\n' > "$work/tinyproxy.conf"
 tinyproxy -d -c "$work/tinyproxy.conf" > "$work/tinyproxy.log" 2>&1 &
+TMPDIR=$work stubs/SqlServer/start.sh 14334
+trap 'kill $(jobs -p) $(cat "$work/sqlserver.pid") 2>/dev/null' EXIT
 sleep 2
 
 packages=$(dotnet nuget locals global-packages -l | sed 's/^global-packages: //')
-mono "$packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe" tests/WIRE.Tests/bin/Debug/net48/WIRE.Tests.dll "$@"
+mono "$packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe" tests/WIRE.Tests/bin/Debug/net48/WIRE.Tests.exe "$@"

@@ -931,6 +931,13 @@ Public Class ServiceCode
       processInfo.Arguments = "/TEMPFILE""" & msTempFile & """ /PROC""" & i.ToString & """"
 
       processInfo.FileName = msDIR & "WIREProcessor.exe"
+      ' Mono on Linux splits Arguments as a shell does and would drop the double quotes, so there
+      ' each switch goes in single quotes; and it finds the program's own DLLs and config only
+      ' through a path with "/".
+      If Environment.OSVersion.Platform = PlatformID.Unix Then
+        processInfo.Arguments = "'/TEMPFILE""" & msTempFile & """' '/PROC""" & i.ToString & """'"
+        processInfo.FileName = processInfo.FileName.Replace("\", "/")
+      End If
 
       Select Case i
         Case 1

@@ -86,11 +86,7 @@ Public Module Helpers
 
     ''' <summary>The message texts of a CM-format log, in order.</summary>
     Public Function LogLines(sLog As String) As List(Of String)
-        Dim oLines As New List(Of String)
-        For Each sLine As String In File.ReadAllLines(sLog)
-            If sLine.StartsWith("<![LOG[") Then oLines.Add(sLine.Substring(7, sLine.IndexOf("]LOG]!>") - 7))
-        Next
-        Return oLines
+        Return Text.RegularExpressions.Regex.Matches(File.ReadAllText(sLog), "<!\[LOG\[(.*?)\]LOG\]!>", Text.RegularExpressions.RegexOptions.Singleline).Cast(Of Text.RegularExpressions.Match).Select(Function(m) m.Groups(1).Value).ToList
     End Function
 
     ''' <summary>Writes values under HKLM\sKey and saves them at once for the programs to read.</summary>
