@@ -16,4 +16,4 @@ trap 'kill $(jobs -p) $(cat "$work/sqlserver.pid") 2>/dev/null' EXIT
 sleep 2
 
 packages=$(dotnet nuget locals global-packages -l | sed 's/^global-packages: //')
-mono "$packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe" tests/WIRE.Tests/bin/Debug/net48/WIRE.Tests.exe "$@"
+xvfb-run -a mono "$packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe" tests/WIRE.Tests/bin/Debug/net48/WIRE.Tests.exe "$@"

@@ -4,7 +4,7 @@ Imports System.Net
 Imports System.Xml
 Imports System.Web.Script.Serialization
 Imports Ionic.Zip
-Imports WIRE_Setup.ES_Info1
+Imports WIRE_Setup.ES_Info
 Imports WIRE_Setup.ES_Telemetry
 Imports WIRE_Setup.ReportService2010
 Imports System.Configuration
@@ -66,6 +66,11 @@ Module SetupModule
 
     Public gbError As Boolean = False
     Public gbCancel As Boolean = False
+
+    ' Log line types: information, warning, error.
+    Public Const CLogTypeInfo As Integer = 1
+    Public Const CLogTypeWarning As Integer = 2
+    Public Const CLogTypeError As Integer = 3
 
     Private m_xmld As XmlDocument = New XmlDocument
     Private m_nodelist As XmlNodeList
@@ -169,15 +174,15 @@ Module SetupModule
     ''' </summary>
     Public Function CheckLKThruWeb() As String
         Dim sResponse As String
-        Dim bind As ES_Info1.BasicHttpsBinding_IESInfo
-        Dim oInfo As ES_Info1.CompanyInput
+        Dim bind As ES_Info.BasicHttpsBinding_IESInfo
+        Dim oInfo As ES_Info.CompanyInput
 
         ' This sets TLS 1.2 for every later HTTPS call in the process, not just this one.
         ServicePointManager.SecurityProtocol = SecurityProtocolType.Tls12
 
         Try
-            bind = New ES_Info1.BasicHttpsBinding_IESInfo
-            oInfo = New ES_Info1.CompanyInput()
+            bind = New ES_Info.BasicHttpsBinding_IESInfo
+            oInfo = New ES_Info.CompanyInput()
             bind.Timeout = 10000000
             oInfo.LK = gsLicenseKey
             oInfo.CompanyName = gsCompanyName
@@ -463,8 +468,9 @@ Module SetupModule
     End Sub
 
     ''' <summary>
-    ''' Walks back from the end of the temp file name to the last "\" and removes it and everything
-    ''' after. "C:\T\tmp1A.tmp" gives "C:\T", so the log becomes "C:\T\WIRESetup.log".
+    ''' Walks back from the end of the temp file name to the last directory separator ("\", or "/"
+    ''' on Linux) and removes it and everything after. "C:\T\tmp1A.tmp" gives "C:\T", so the log
+    ''' becomes "C:\T\WIRESetup.log".
     ''' GetTempFileName also creates that empty temp file.
     ''' </summary>
     Private Sub FindTempDirectory()
@@ -479,7 +485,7 @@ Module SetupModule
         iIndex = sNewFile.Length
         iLength = 0
 
-        Do While value <> "\" And iIndex <> 1
+        Do While value <> Path.DirectorySeparatorChar And iIndex <> 1
             iIndex = iIndex - 1
             value = sNewFile.Substring(iIndex, 1)
             iLength = iLength + 1
@@ -553,7 +559,7 @@ Module SetupModule
     ''' </summary>
     Private Function LogDate(sDate As String) As String
         Dim sDay, sMonth, sYear As String
-        sDay = Day(CType(sDate, Date))
+        sDay = Microsoft.VisualBasic.Day(CType(sDate, Date))
         sMonth = Month(CType(sDate, Date))
         sYear = Year(CType(sDate, Date))
         LogDate = sMonth & "-" & sDay & "-" & sYear
@@ -572,8 +578,9 @@ Module SetupModule
     End Function
 
     ''' <summary>
-    ''' gsDIR is the startup path up to the last "\Setup", so "D:\WIRE\Setup" gives "D:\WIRE". The
-    ''' match is case-sensitive. Without "\Setup", Substring throws and gsDIR is left unchanged.
+    ''' gsDIR is the startup path up to the last "\Setup" ("/Setup" on Linux), so "D:\WIRE\Setup"
+    ''' gives "D:\WIRE". The match is case-sensitive. Without it, Substring throws and gsDIR is left
+    ''' unchanged.
     ''' </summary>
     Public Sub GetDirectoryPath()
         Try
@@ -582,7 +589,7 @@ Module SetupModule
             Dim iFind As Integer
 
             sLoc = Application.StartupPath
-            iFind = sLoc.LastIndexOf("\Setup")
+            iFind = sLoc.LastIndexOf(Path.DirectorySeparatorChar & "Setup")
             slastSlash = sLoc.Substring(0, iFind)
             gsDIR = slastSlash
             AddLine("...File Path: " & gsDIR, CLogTypeInfo)
@@ -1169,8 +1176,8 @@ Module SetupModule
             AddToRegistry("CompanyName", gsCompanyName, False)
             AddToRegistry("Version", gsVersion, False)
             AddToRegistry("RingCode", sring, False)
-            ' Stores the parent of gsDIR, so "D:\Apps\WIRE" gives "D:\Apps".
-            iLastSlash = gsDIR.LastIndexOf("\")
+            ' Stores the parent of gsDIR, so "D:\Apps\WIRE" gives "D:\Apps" (and "/opt/WIRE" "/opt").
+            iLastSlash = gsDIR.LastIndexOf(Path.DirectorySeparatorChar)
             sLoc = gsDIR.Substring(0, iLastSlash)
             AddToRegistry("Path", sLoc, True)
 

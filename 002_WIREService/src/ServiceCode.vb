@@ -399,7 +399,11 @@ Public Class ServiceCode
       ' NextCheck is stored as text and parsed with CDate, so it is read with the current
       ' culture's date format. If the key or value is missing, the exception is caught and logged
       ' here.
-      sNextCheck = Registry.LocalMachine.OpenSubKey("Software\Ralrato\Warranty Information Reporting Enterprise\Service", True).GetValue("NextCheck")
+      ' Keys are closed after use: Mono on Linux keeps an open key's values in memory and would not
+      ' see what setup or an administrator writes while the service runs.
+      Dim oKey As RegistryKey = Registry.LocalMachine.OpenSubKey("Software\Ralrato\Warranty Information Reporting Enterprise\Service", True)
+      sNextCheck = oKey.GetValue("NextCheck")
+      oKey.Close()
 
       ' Until NextCheck passes, each callback only arms another 5-minute one-shot timer.
       If Date.Now > CDate(sNextCheck) Then
@@ -428,7 +432,7 @@ Public Class ServiceCode
             AddLine("AddInfoToRegKey", 1)
 
             Dim masterKey As RegistryKey = Microsoft.Win32.Registry.LocalMachine.OpenSubKey("Software", True)
-            masterKey.CreateSubKey("Ralrato\Warranty Information Reporting Enterprise\Service")
+            masterKey.CreateSubKey("Ralrato\Warranty Information Reporting Enterprise\Service").Close()
             masterKey.Close()
 
             Dim oKey As RegistryKey = Microsoft.Win32.Registry.LocalMachine.OpenSubKey("Software\Ralrato\Warranty Information Reporting Enterprise\Service", True)
@@ -450,6 +454,7 @@ Public Class ServiceCode
             ' only here; ResetNextCheck later moves the check 24 hours past the moment processing
             ' ends.
             oKey.SetValue("NextCheck", mdNextRunTime.ToString)
+            oKey.Close()
         Catch ex As Exception
             AddLine("Error in AddInfoToReg: " & ex.Message, 3)
         End Try
@@ -467,6 +472,7 @@ Public Class ServiceCode
         ' RegistryKey.SetValue stores a Date as its ToString text. TimerCallback reads it back
         ' with CDate.
         oKey.SetValue("NextCheck", Now.AddHours(24))
+        oKey.Close()
 
     End Sub
     Private Function ReadFromRegistry(ByVal sTitle As String, ByVal bSettings As Boolean) As String
@@ -491,6 +497,7 @@ Public Class ServiceCode
             ' A missing value returns Nothing. A missing key makes OpenSubKey return Nothing,
             ' which throws and yields "Not Found".
             sResults = oKey.GetValue(sTitle)
+            oKey.Close()
         Catch ex As Exception
             sResults = "Not Found"
         End Try
@@ -517,6 +524,7 @@ Public Class ServiceCode
 
             Dim oKey As RegistryKey = Microsoft.Win32.Registry.LocalMachine.OpenSubKey("Software\Ralrato\Warranty Information Reporting Enterprise\Settings", True)
             cCollections = CType(oKey.GetValue("Collections"), String())
+            oKey.Close()
             ' Collections is a multi-string value. Each ID is wrapped in single quotes, with any
             ' embedded quote doubled, so it stays a literal inside the IN list. For example,
             ' {"ABC00012","ABC00013"} becomes 'ABC00012','ABC00013'.

@@ -14,7 +14,7 @@ Public Module Helpers
 
     Public ReadOnly Property RepoRoot As String
         Get
-            Dim sDir As String = AppDomain.CurrentDomain.BaseDirectory
+            Dim sDir As String = Path.GetDirectoryName(New Uri(GetType(Helpers).Assembly.CodeBase).LocalPath)
             Do Until Directory.Exists(Path.Combine(sDir, "stubs"))
                 sDir = Path.GetDirectoryName(sDir.TrimEnd("/"c))
             Loop
@@ -28,8 +28,9 @@ Public Module Helpers
         End Get
     End Property
 
-    ''' <summary>A new empty folder for one test.</summary>
+    ''' <summary>A new empty folder for one test; in a test's own process, the folder of its caller.</summary>
     Public Function NewFolder() As String
+        If Environment.GetEnvironmentVariable("WIRE_TEST_FOLDER") IsNot Nothing Then Return Environment.GetEnvironmentVariable("WIRE_TEST_FOLDER")
         Dim sDir As String = Path.Combine(Path.GetTempPath, "wiretest-" & Guid.NewGuid.ToString("N").Substring(0, 8))
         Directory.CreateDirectory(sDir)
         Return sDir
@@ -51,6 +52,43 @@ Public Module Helpers
             If Not oProcess.WaitForExit(120000) Then oProcess.Kill()
             Return oProcess.ExitCode
         End Using
+    End Function
+
+    ''' <summary>
+    ''' Runs a test again in a process of its own (this assembly, on the same display), where WinForms
+    ''' runs as in the wizard and setup may end the process: True here once that run has passed, and
+    ''' False in that process, where the test goes on. Both share the test's folder.
+    ''' </summary>
+    Public Function InOwnProcess(oTest As Object, sMethod As String, sFolder As String, ParamArray aoArgs As Object()) As Boolean
+        If Environment.GetEnvironmentVariable("WIRE_TEST_FOLDER") IsNot Nothing Then Return False
+        Dim asArgs As String() = {New Uri(oTest.GetType.Assembly.CodeBase).LocalPath, "--test", oTest.GetType.FullName, sMethod}.Concat(aoArgs.Select(Function(o) If(o Is Nothing, "<null>", o.ToString))).ToArray
+        Dim oInfo As New ProcessStartInfo("mono", String.Join(" ", asArgs.Select(Function(s) "'" & s.Replace("'", "'\''") & "'")))
+        oInfo.UseShellExecute = False
+        oInfo.RedirectStandardOutput = True
+        oInfo.RedirectStandardError = True
+        oInfo.EnvironmentVariables("WIRE_TEST_FOLDER") = sFolder
+        oInfo.EnvironmentVariables("TMPDIR") = sFolder
+        Using oProcess As Process = Process.Start(oInfo)
+            Dim oError As Threading.Tasks.Task(Of String) = oProcess.StandardError.ReadToEndAsync
+            Dim sOutput As String = oProcess.StandardOutput.ReadToEnd
+            If Not oProcess.WaitForExit(600000) Then oProcess.Kill()
+            Assert.True(oProcess.ExitCode = 0, sOutput & oError.Result)
+        End Using
+        Return True
+    End Function
+
+    ''' <summary>In a test's own process: runs the test named by the arguments; 0 when it passed.</summary>
+    Public Function RunTest(asArgs As String()) As Integer
+        Dim oType As Type = GetType(Helpers).Assembly.GetType(asArgs(1))
+        Dim oMethod As Reflection.MethodInfo = oType.GetMethod(asArgs(2))
+        Dim aoArgs As Object() = oMethod.GetParameters.Select(Function(p, i) If(asArgs(3 + i) = "<null>", Nothing, Convert.ChangeType(asArgs(3 + i), p.ParameterType))).ToArray
+        Try
+            oMethod.Invoke(Activator.CreateInstance(oType), aoArgs)
+            Return 0
+        Catch ex As Reflection.TargetInvocationException
+            Console.Error.WriteLine(ex.InnerException.ToString)
+            Return 1
+        End Try
     End Function
 
     ''' <summary>Waits up to iSeconds for a condition to hold.</summary>
@@ -112,11 +150,25 @@ Public Module Helpers
         Return If(oNode Is Nothing, Nothing, oNode.InnerText)
     End Function
 
-    ''' <summary>Removes what a test left in the registry under HKLM\Software.</summary>
+    ''' <summary>
+    ''' Removes what a test left in the registry under HKLM\Software, and what this process keeps in
+    ''' memory of those keys (Mono keeps every key it opened, subkeys of a deleted key too).
+    ''' </summary>
     Public Sub ClearRegistry(ParamArray asKeys As String())
+        Dim oHandlers As Type = GetType(Registry).Assembly.GetType("Microsoft.Win32.KeyHandler")
+        Dim oByDir As Hashtable = CType(oHandlers.GetField("dir_to_handler", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).GetValue(Nothing), Hashtable)
+        Dim oByKey As Hashtable = CType(oHandlers.GetField("key_to_handler", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).GetValue(Nothing), Hashtable)
         For Each sKey As String In asKeys
-            Registry.LocalMachine.DeleteSubKeyTree(sKey, False)
             Dim sDir As String = Path.Combine(Environment.GetEnvironmentVariable("MONO_REGISTRY_PATH"), "LocalMachine", sKey.Replace("\", "/").ToLower)
+            SyncLock oHandlers
+                For Each sCached As String In oByDir.Keys.Cast(Of String).Where(Function(d) d.StartsWith(sDir, StringComparison.OrdinalIgnoreCase)).ToList
+                    Dim oHandler As Object = oByDir(sCached)
+                    oByDir.Remove(sCached)
+                    For Each oKey As Object In oByKey.Keys.Cast(Of Object).Where(Function(k) oByKey(k) Is oHandler).ToList
+                        oByKey.Remove(oKey)
+                    Next
+                Next
+            End SyncLock
             If Directory.Exists(sDir) Then Directory.Delete(sDir, True)
         Next
     End Sub
