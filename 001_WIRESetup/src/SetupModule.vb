@@ -226,11 +226,12 @@ Module SetupModule
                 gsCompanyName = fileReader.Trim
                 Dim sCheck As String = CheckLKThruWeb()
                 ' Any exception in CheckLKThruWeb maps to "NoWebAccess", so any failure of the web
-                ' call falls back to the offline key check. That path doesn't call
-                ' AssignVariables, so the WMI and SQL settings stay unset.
+                ' call falls back to the offline key check. Like the online path, a valid key
+                ' then collects the WMI and SQL settings with AssignVariables.
                 If sCheck = "NoWebAccess" Then
                     If ParseInfoFromLicenseKey() Then
                         AddLine("...License Key read from .lic file is valid", CLogTypeInfo)
+                        AssignVariables()
                         ReadLicenseFile = True
                     Else
                         AddLine("....License Key File is incorrect", CLogTypeError)
@@ -393,6 +394,23 @@ Module SetupModule
     End Function
 
 #End Region
+
+    ''' <summary>
+    ''' Hands the proxy panel's values to WIREProcessor, which reads ProxyURL, ProxyUser and
+    ''' ProxyPassword, encrypted with its own key, from its config in bin.
+    ''' </summary>
+    Public Sub SaveProxyToProcessorConfig()
+        Try
+            Dim oConfig As System.Configuration.Configuration = ConfigurationManager.OpenExeConfiguration(gsDIR & "\bin\WIREProcessor.exe")
+            oConfig.AppSettings.Settings.Item("ProxyURL").Value = gsProxyURL
+            oConfig.AppSettings.Settings.Item("ProxyUser").Value = gsProxyUser
+            oConfig.AppSettings.Settings.Item("ProxyPassword").Value = WIREProcessor.WorkingCode.EncryptString128Bit(gsProxyPassword, WIREProcessor.WorkingCode.ProxyPasswordKey)
+            oConfig.Save(ConfigurationSaveMode.Modified)
+            AddLine("...Proxy settings saved for WIREProcessor: " & gsProxyURL, CLogTypeInfo)
+        Catch ex As Exception
+            AddLine("Error in SaveProxyToProcessorConfig: " & ex.Message, CLogTypeError)
+        End Try
+    End Sub
 
     Public Sub SaveToConfig(ByVal sName As Object, ByRef sValue As Object)
         Try
@@ -611,7 +629,9 @@ Module SetupModule
                 Directory.Delete(myFolder, True)
             Next
 
-            Dim oDirInfo As New System.IO.DirectoryInfo(gsDIR + "\Reports")
+            ' Unzip renamed the package in Setup\Reports to WIRE.zip: it gets its name back there,
+            ' so that the next run of setup finds it.
+            Dim oDirInfo As New System.IO.DirectoryInfo(gsDIR + "\Setup\Reports")
             For Each myFileInfo In oDirInfo.GetFiles
                 If myFileInfo.Extension = ".zip" Then
                     ' A second .zip in the folder would collide with WIRE.eis and end the cleanup
@@ -710,11 +730,12 @@ Module SetupModule
         Try
             ' These paths must be set before BackupMOF and RenameMOF, which read and change the
             ' module fields.
-            msPath = GetConfigurationMOF()
+            ' The folder is found and named with this system's separator ("/" on Linux).
+            msPath = GetConfigurationMOF().Replace("\", Path.DirectorySeparatorChar)
             msPathEdited = My.Computer.FileSystem.GetParentPath(msPath)
-            msPath = msPathEdited & "\Configuration.mof"
-            msPathToEdit = msPathEdited & "\ConfigurationBackup.mof"
-            msPathEdited = msPathEdited & "\ConfigurationEdited.mof"
+            msPath = msPathEdited & Path.DirectorySeparatorChar & "Configuration.mof"
+            msPathToEdit = msPathEdited & Path.DirectorySeparatorChar & "ConfigurationBackup.mof"
+            msPathEdited = msPathEdited & Path.DirectorySeparatorChar & "ConfigurationEdited.mof"
 
             If BackupMOF() Then
                 frmMain.IncrementProgress("Editing Configuration.mof")
@@ -865,8 +886,8 @@ Module SetupModule
                     Dim strBackupName As String
                     strFolder = My.Computer.FileSystem.GetParentPath(msPathToEdit)
                     strBackupName = "ConfigurationBackup" & i.ToString & ".mof"
-                    If My.Computer.FileSystem.FileExists(strFolder & "\" & strBackupName) = False Then
-                        msPathToEdit = strFolder & "\" & strBackupName
+                    If My.Computer.FileSystem.FileExists(strFolder & Path.DirectorySeparatorChar & strBackupName) = False Then
+                        msPathToEdit = strFolder & Path.DirectorySeparatorChar & strBackupName
                         blnFileRenamed = True
                         Exit For
 
@@ -1635,6 +1656,9 @@ Module SetupModule
                 ' space between each switch and its quoted value.
                 myProcessStartInfo.Arguments = "/TEMPFILE" & Chr(34) & msTempFile & Chr(34) & " /PROC" & Chr(34) & "1" & Chr(34)
                 myProcessStartInfo.FileName = gsDIR & "/bin/WIREProcessor.exe"
+                ' Mono on Linux splits Arguments as a shell does and would drop the double quotes,
+                ' so there each switch goes in single quotes.
+                If Environment.OSVersion.Platform = PlatformID.Unix Then myProcessStartInfo.Arguments = "'/TEMPFILE" & Chr(34) & msTempFile & Chr(34) & "' '/PROC" & Chr(34) & "1" & Chr(34) & "'"
                 myProcess.StartInfo = myProcessStartInfo
                 ' Start doesn't wait, so the processor runs while the setup goes on to create
                 ' reports.

@@ -217,6 +217,8 @@ Public Class frmMain
         ' so RBA reports are off by default.
         gbCreateRBA = Not chkNoRBAC.Checked
         AddLine("...Create RBAC Reports: " & gbCreateRBA.ToString, 1)
+        gbProxy = chkProxy.Checked
+        AddLine("...Proxy Required: " & gbProxy.ToString, 1)
 
         ReadXMLFile()
 
@@ -453,6 +455,7 @@ Public Class frmMain
         gsProxyURL = txtProxyURL.Text
         gsProxyUser = txtProxyUser.Text
         gsProxyPassword = txtProxyPassword.Text
+        SaveProxyToProcessorConfig()
         LoadProgress()
 
     End Sub
@@ -527,7 +530,8 @@ Public Class frmMain
 
 
     Private Sub cmdOpen_Click(sender As Object, e As EventArgs) Handles cmdOpen.Click
-        System.Diagnostics.Process.Start(gsLogFileName)
+        ' On Linux the desktop's xdg-open opens it (Mono starts only programs), by its path with "/".
+        If Environment.OSVersion.Platform = PlatformID.Unix Then System.Diagnostics.Process.Start("xdg-open", "'" & gsLogFileName.Replace("\", "/") & "'") Else System.Diagnostics.Process.Start(gsLogFileName)
     End Sub
 
 

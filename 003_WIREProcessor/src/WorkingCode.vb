@@ -6,7 +6,7 @@ Imports System.Security.Cryptography
 Imports Microsoft.VisualBasic.FileIO
 Imports System.Configuration
 Imports System.Net
-Module WorkingCode
+Public Module WorkingCode
     ' Program Info
     Public gsVersion As String = My.Application.Info.Version.ToString
     ''' <summary>
@@ -25,6 +25,8 @@ Module WorkingCode
     Public gsProxyURL As String
     Public gsProxyUsername As String
     Public gsProxyPassword As String
+    ''' <summary>The key ProxyPassword is encrypted with; setup encrypts it with the same key.</summary>
+    Public Const ProxyPasswordKey As String = "<PROXY_PASSWORD_KEY>"
     'config variables
     Public gsWebService As String
     Public gsSecurity As String
@@ -616,7 +618,7 @@ Module WorkingCode
             ' Must use the same key that was passed to EncryptString128Bit when the config
             ' value was produced. The password is only reported as present or absent and is
             ' never written to the log.
-            gsProxyPassword = Decrypt(gsProxyPassword, "<PROXY_PASSWORD_KEY>")
+            gsProxyPassword = Decrypt(gsProxyPassword, ProxyPasswordKey)
 
             If gsProxyURL <> "" Then
                 Call AddProcLine("Proxy information detected.", 1)

@@ -14,7 +14,8 @@ Module Site
         Directory.CreateDirectory(Path.Combine(sRoot, "logs"))
         Directory.CreateDirectory(Path.Combine(sInstall, "inboxes", "auth", "ddm.box"))
         Directory.CreateDirectory(Path.Combine(sInstall, "inboxes", "clifiles.src", "hinv"))
-        File.WriteAllText(Path.Combine(sInstall, "inboxes", "clifiles.src", "hinv", "configuration.mof"), "// Hardware inventory classes the clients report." & vbLf)
+        ' Named as setup names it: Windows ignores the case of a name, Linux does not.
+        File.WriteAllText(Path.Combine(sInstall, "inboxes", "clifiles.src", "hinv", "Configuration.mof"), "// Hardware inventory classes the clients report." & vbLf)
 
         ' The site server: Setup Type 1, its installation folder and its inboxes.
         SetValues("SOFTWARE\Microsoft\SMS\Setup", "Type", 1, "Installation Directory", sInstall)

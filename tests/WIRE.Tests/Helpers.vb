@@ -14,6 +14,7 @@ Public Module Helpers
 
     Public ReadOnly Property RepoRoot As String
         Get
+            If Environment.GetEnvironmentVariable("WIRE_REPO") IsNot Nothing Then Return Environment.GetEnvironmentVariable("WIRE_REPO")
             Dim sDir As String = Path.GetDirectoryName(New Uri(GetType(Helpers).Assembly.CodeBase).LocalPath)
             Do Until Directory.Exists(Path.Combine(sDir, "stubs"))
                 sDir = Path.GetDirectoryName(sDir.TrimEnd("/"c))
@@ -56,23 +57,53 @@ Public Module Helpers
 
     ''' <summary>
     ''' Runs a test again in a process of its own (this assembly, on the same display), where WinForms
-    ''' runs as in the wizard and setup may end the process: True here once that run has passed, and
-    ''' False in that process, where the test goes on. Both share the test's folder.
+    ''' runs as in the wizard: True here once that run has passed, and False in that process, where
+    ''' the test goes on. Both share the test's folder. Where bEndsSetup, setup ends that process
+    ''' (its End) before the test can finish there.
     ''' </summary>
-    Public Function InOwnProcess(oTest As Object, sMethod As String, sFolder As String, ParamArray aoArgs As Object()) As Boolean
+    Public Function InOwnProcess(oTest As Object, sMethod As String, sFolder As String, bEndsSetup As Boolean, ParamArray aoArgs As Object()) As Boolean
         If Environment.GetEnvironmentVariable("WIRE_TEST_FOLDER") IsNot Nothing Then Return False
-        Dim asArgs As String() = {New Uri(oTest.GetType.Assembly.CodeBase).LocalPath, "--test", oTest.GetType.FullName, sMethod}.Concat(aoArgs.Select(Function(o) If(o Is Nothing, "<null>", o.ToString))).ToArray
+        Return RunInOwnProcess(New Uri(oTest.GetType.Assembly.CodeBase).LocalPath, oTest, sMethod, sFolder, bEndsSetup, aoArgs)
+    End Function
+
+    ''' <summary>
+    ''' As InOwnProcess, from a copy of the install layout in sFolder/WIRE with this assembly beside
+    ''' WIRESetup.exe in Setup, where setup finds its install folder as when installed.
+    ''' </summary>
+    Public Function InOwnInstall(oTest As Object, sMethod As String, sFolder As String) As Boolean
+        If Environment.GetEnvironmentVariable("WIRE_TEST_FOLDER") IsNot Nothing Then Return False
+        Dim sInstall As String = Path.Combine(sFolder, "WIRE")
+        For Each sFile As String In Directory.GetFiles(Path.Combine(RepoRoot, "WIRE"), "*", SearchOption.AllDirectories)
+            Dim sCopy As String = Path.Combine(sInstall, sFile.Substring(Path.Combine(RepoRoot, "WIRE").Length + 1))
+            Directory.CreateDirectory(Path.GetDirectoryName(sCopy))
+            File.Copy(sFile, sCopy)
+        Next
+        For Each sDir As String In Directory.GetDirectories(Path.Combine(RepoRoot, "WIRE"))
+            Directory.CreateDirectory(Path.Combine(sInstall, Path.GetFileName(sDir)))
+        Next
+        Dim sTests As String = Path.GetDirectoryName(New Uri(oTest.GetType.Assembly.CodeBase).LocalPath)
+        For Each sFile As String In Directory.GetFiles(sTests)
+            File.Copy(sFile, Path.Combine(sInstall, "Setup", Path.GetFileName(sFile)), True)
+        Next
+        Return RunInOwnProcess(Path.Combine(sInstall, "Setup", Path.GetFileName(New Uri(oTest.GetType.Assembly.CodeBase).LocalPath)), oTest, sMethod, sFolder, False, {})
+    End Function
+
+    Private Const PassedMark As String = "WIRE test passed in its own process"
+
+    Private Function RunInOwnProcess(sExe As String, oTest As Object, sMethod As String, sFolder As String, bEndsSetup As Boolean, aoArgs As Object()) As Boolean
+        Dim asArgs As String() = {sExe, "--test", oTest.GetType.FullName, sMethod}.Concat(aoArgs.Select(Function(o) If(o Is Nothing, "<null>", o.ToString))).ToArray
         Dim oInfo As New ProcessStartInfo("mono", String.Join(" ", asArgs.Select(Function(s) "'" & s.Replace("'", "'\''") & "'")))
         oInfo.UseShellExecute = False
         oInfo.RedirectStandardOutput = True
         oInfo.RedirectStandardError = True
         oInfo.EnvironmentVariables("WIRE_TEST_FOLDER") = sFolder
         oInfo.EnvironmentVariables("TMPDIR") = sFolder
+        oInfo.EnvironmentVariables("WIRE_REPO") = RepoRoot
         Using oProcess As Process = Process.Start(oInfo)
             Dim oError As Threading.Tasks.Task(Of String) = oProcess.StandardError.ReadToEndAsync
             Dim sOutput As String = oProcess.StandardOutput.ReadToEnd
             If Not oProcess.WaitForExit(600000) Then oProcess.Kill()
-            Assert.True(oProcess.ExitCode = 0, sOutput & oError.Result)
+            Assert.True(oProcess.ExitCode = 0 AndAlso (bEndsSetup Xor sOutput.Contains(PassedMark)), sOutput & oError.Result)
         End Using
         Return True
     End Function
@@ -84,6 +115,7 @@ Public Module Helpers
         Dim aoArgs As Object() = oMethod.GetParameters.Select(Function(p, i) If(asArgs(3 + i) = "<null>", Nothing, Convert.ChangeType(asArgs(3 + i), p.ParameterType))).ToArray
         Try
             oMethod.Invoke(Activator.CreateInstance(oType), aoArgs)
+            Console.WriteLine(PassedMark)
             Return 0
         Catch ex As Reflection.TargetInvocationException
             Console.Error.WriteLine(ex.InnerException.ToString)

@@ -14,12 +14,14 @@ Public Module RetryingProcessor
         ' its own folder as Mono reports it leaves out, so the path is taken as given.
         Dim sSelf As String = Environment.GetCommandLineArgs()(0)
         Dim sMarker As String = sSelf.Replace("WIREProcessor.exe", "first-run")
-        If Not File.Exists(sMarker) Then
-            File.WriteAllText(sMarker, String.Join(" ", asArgs))
+        Try
+            ' Only one run, of the slots started together, is the first.
+            File.Open(sMarker, FileMode.CreateNew).Close()
             ' As long as a real run takes, so that the service has logged the start before the exit.
             Threading.Thread.Sleep(2000)
             Return 255
-        End If
+        Catch ex As IOException
+        End Try
         Dim oInfo As New ProcessStartInfo("mono", String.Join(" ", {sSelf.Replace("WIREProcessor.exe", "RealProcessor.exe")}.Concat(asArgs).Select(Function(s) "'" & s & "'")))
         oInfo.UseShellExecute = False
         Using oProcess As Process = Process.Start(oInfo)

@@ -23,7 +23,7 @@ Public Class SetupTests
 
     <Fact>
     Public Sub SiteStandInMakesThisComputerTheSiteServer()
-        If InOwnProcess(Me, NameOf(SiteStandInMakesThisComputerTheSiteServer), msTemp) Then Return
+        If InOwnProcess(Me, NameOf(SiteStandInMakesThisComputerTheSiteServer), msTemp, False) Then Return
         SeedSite(msSite)
         OnUi(Sub()
                  Setup("GetLogFilePath")
@@ -45,7 +45,7 @@ Public Class SetupTests
     <InlineData("btnOK")>
     <InlineData("btnCancel")>
     Public Sub SiteServerDialogRefusesAnEmptyName(sButton As String)
-        If InOwnProcess(Me, NameOf(SiteServerDialogRefusesAnEmptyName), msTemp, sButton) Then
+        If InOwnProcess(Me, NameOf(SiteServerDialogRefusesAnEmptyName), msTemp, sButton = "btnCancel", sButton) Then
             Dim oLog As List(Of String) = LogLines(Path.Combine(msTemp, "WIRESetup.log"))
             Assert.Contains("Not a SMS site Server", oLog)
             Assert.Equal(sButton = "btnCancel", oLog.Contains("Setup complete."))
@@ -74,7 +74,7 @@ Public Class SetupTests
     ''' </summary>
     <Fact>
     Public Sub MadeUpLicenceFileIsRefusedAndTheLicencePanelStays()
-        If InOwnProcess(Me, NameOf(MadeUpLicenceFileIsRefusedAndTheLicencePanelStays), msTemp) Then Return
+        If InOwnProcess(Me, NameOf(MadeUpLicenceFileIsRefusedAndTheLicencePanelStays), msTemp, False) Then Return
         SeedSite(msSite)
         Dim sLicence As String = Path.Combine(msTemp, "Warranty Information Reporting.lic")
         File.WriteAllText(sLicence, "Company: Contoso" & vbCrLf & "LicenseKey: ABCD-EFGH-IJKL-MNOP-QRST-UVWX-YZ12" & vbCrLf)
@@ -103,7 +103,7 @@ Public Class SetupTests
 
     <Fact>
     Public Sub MadeUpKeyInTheRegistryIsRefused()
-        If InOwnProcess(Me, NameOf(MadeUpKeyInTheRegistryIsRefused), msTemp) Then Return
+        If InOwnProcess(Me, NameOf(MadeUpKeyInTheRegistryIsRefused), msTemp, False) Then Return
         SeedSite(msSite)
         SetValues(WIREKey, "LicenseKey", "ABCD-EFGH-IJKL-MNOP-QRST-UVWX-YZ12", "CompanyName", "Contoso")
         Dim sPanel As String = Nothing

@@ -11,14 +11,22 @@ Imports Xunit
 ''' dialog the code shows.
 ''' </summary>
 Public Module Wizard
-    Public ReadOnly SetupAssembly As Assembly = Assembly.LoadFrom(Path.Combine(RepoRoot, "WIRE", "Setup", "WIRESetup.exe"))
+    Public ReadOnly SetupAssembly As Assembly = Assembly.LoadFrom(Path.Combine(If(File.Exists(Path.Combine(TestFolder, "WIRESetup.exe")), TestFolder, Path.Combine(RepoRoot, "WIRE", "Setup")), "WIRESetup.exe"))
     Private ReadOnly moModule As Type = SetupAssembly.GetType("WIRE_Setup.SetupModule")
+    ''' <summary>Where this assembly runs from: beside WIRESetup.exe in a test's install copy.</summary>
+    Private ReadOnly Property TestFolder As String
+        Get
+            Return Path.GetDirectoryName(New Uri(GetType(Wizard).Assembly.CodeBase).LocalPath)
+        End Get
+    End Property
+
     Private Const AnyMember As BindingFlags = BindingFlags.Public Or BindingFlags.NonPublic Or BindingFlags.Static Or BindingFlags.Instance
 
     ''' <summary>The texts of the message boxes shown, in order.</summary>
     Public ReadOnly Messages As New List(Of String)
     Private moAnswers As New Queue(Of DialogResult)
     Private moOnDialog As Action(Of Form)
+    Private moDialogError As Exception
     Private ReadOnly moHandled As New HashSet(Of Form)
     Private ReadOnly moWork As New BlockingCollection(Of Action)
     Private moThread As Thread
@@ -44,6 +52,7 @@ Public Module Wizard
         Messages.Clear()
         moAnswers = New Queue(Of DialogResult)(If(aeAnswers, {}))
         moOnDialog = oOnDialog
+        moDialogError = Nothing
         Dim oError As Exception = Nothing
         Using oDone As New ManualResetEventSlim
             moWork.Add(Sub()
@@ -58,6 +67,7 @@ Public Module Wizard
                        End Sub)
             If Not oDone.Wait(TimeSpan.FromMinutes(5)) Then Throw New TimeoutException("The wizard did not finish: " & String.Join(" | ", Messages))
         End Using
+        oError = If(oError, moDialogError)
         If oError IsNot Nothing Then Throw New Exception(oError.ToString)
     End Sub
 
@@ -75,7 +85,15 @@ Public Module Wizard
             ElseIf moOnDialog IsNot Nothing Then
                 ' After this tick: the timer does not tick while its own handler runs.
                 Dim oOnDialog As Action(Of Form) = moOnDialog
-                oForm.BeginInvoke(Sub() oOnDialog(oForm))
+                oForm.BeginInvoke(Sub()
+                                      Try
+                                          oOnDialog(oForm)
+                                      Catch ex As Exception
+                                          ' The test's hand failed: the dialog is closed so that the test ends.
+                                          moDialogError = ex
+                                          oForm.Close()
+                                      End Try
+                                  End Sub)
             End If
         Next
     End Sub
