@@ -9,6 +9,8 @@ export MONO_REGISTRY_PATH=$work/registry MONO_IOMAP=all
 trap 'kill $(jobs -p) 2>/dev/null' EXIT
 
 mono stubs/WarrantyService/bin/Debug/net48/WarrantyService.exe > "$work/warranty.log" 2>&1 &
+mono stubs/ReportServer/bin/Debug/net48/ReportServer.exe > "$work/reportserver.log" 2>&1 &
+mono stubs/Telemetry/bin/Debug/net48/Telemetry.exe > "$work/telemetry.log" 2>&1 &
 printf 'User nobody\nGroup nogroup\nPort 8899\nListen 127.0.0.1\nLogLevel Info\nBasicAuth wireuser wirepass\n' > "$work/tinyproxy.conf"
 tinyproxy -d -c "$work/tinyproxy.conf" > "$work/tinyproxy.log" 2>&1 &
 TMPDIR=$work stubs/SqlServer/start.sh 14334

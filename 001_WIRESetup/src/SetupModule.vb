@@ -1037,12 +1037,15 @@ Module SetupModule
             'delete the report
             Dim httpReqDelete As HttpWebRequest
             ' Deletes any existing item first so the POST that follows doesn't collide with it. A
-            ' failed delete, such as for an absent item, is ignored.
+            ' failed delete, such as for an absent item, is ignored. sReportFolder starts with the
+            ' WIRE folder.
             Try
-                httpReqDelete = CType(HttpWebRequest.Create("http://" & msCurrServer & "/reports/api/v2.0/CatalogItems(Path='/ConfigMgr_" & gsSiteCode & gsWIREFolderName & "/" & sReportFolder & "/" & sReportName & "')"), HttpWebRequest)
+                httpReqDelete = CType(HttpWebRequest.Create("http://" & msCurrServer & "/reports/api/v2.0/CatalogItems(Path='/ConfigMgr_" & gsSiteCode & "/" & sReportFolder & "/" & sReportName & "')"), HttpWebRequest)
                 httpReqDelete.Method = "Delete"
                 httpReqDelete.UseDefaultCredentials = True
                 Dim response As HttpWebResponse = CType(httpReqDelete.GetResponse(), HttpWebResponse)
+                ' Each answer is closed, or its connection stays taken and later calls to the server wait.
+                response.Close()
             Catch ex As Exception
 
             End Try
@@ -1067,6 +1070,7 @@ Module SetupModule
             End Using
             Dim httpResponse As HttpWebResponse = CType(httpReq.GetResponse(), HttpWebResponse)
             AddLine("....Status Code: " & httpResponse.StatusCode.ToString, CLogTypeInfo)
+            httpResponse.Close()
 
         Catch ex As Exception
             AddLine("....Error in UploadReport: " & ex.Message, CLogTypeError)

@@ -7,7 +7,6 @@ Imports System.Xml
 Imports Microsoft.VisualBasic.FileIO
 
 Module WarrantyService
-    Private Const SoapNamespace As String = "http://schemas.xmlsoap.org/soap/envelope/"
     Private Const ServiceNamespace As String = "http://tempuri.org/"
     Private Const DataNamespace As String = "http://schemas.datacontract.org/2004/07/WIRE_Service"
 
@@ -46,27 +45,16 @@ Module WarrantyService
             Try
                 Answer(oContext)
             Catch ex As Exception
-                Console.WriteLine("Error: " & ex.Message)
-                WriteEnvelope(oContext, 500, Sub(w)
-                                                 w.WriteStartElement("soap", "Fault", SoapNamespace)
-                                                 w.WriteElementString("faultcode", "soap:Client")
-                                                 w.WriteElementString("faultstring", ex.Message)
-                                                 w.WriteEndElement()
-                                             End Sub)
+                WriteFault(oContext, "Client", ex.Message)
             End Try
         Loop
     End Sub
 
     Private Sub Answer(ByVal oContext As HttpListenerContext)
-        Dim oRequest As New XmlDocument
-        oRequest.Load(oContext.Request.InputStream)
-        Dim oNames As New XmlNamespaceManager(oRequest.NameTable)
-        oNames.AddNamespace("soap", SoapNamespace)
-        oNames.AddNamespace("t", ServiceNamespace)
-        oNames.AddNamespace("d", DataNamespace)
-        Dim oInfo As XmlNode = oRequest.SelectSingleNode("/soap:Envelope/soap:Body/t:GetWarrantyData/t:WIREInfo", oNames)
-        If oInfo Is Nothing Then Throw New ArgumentException("The request holds no GetWarrantyData/WIREInfo")
-        Dim fInput As Func(Of String, String) = Function(sName) If(oInfo.SelectSingleNode("d:" & sName, oNames)?.InnerText, "").Trim
+        Dim oOperation As XmlElement = ReadOperation(oContext)
+        Dim oInfo As XmlElement = oOperation.ChildNodes.OfType(Of XmlElement).FirstOrDefault(Function(e) e.LocalName = "WIREInfo")
+        If oOperation.LocalName <> "GetWarrantyData" OrElse oInfo Is Nothing Then Throw New ArgumentException("The request holds no GetWarrantyData/WIREInfo")
+        Dim fInput As Func(Of String, String) = Function(sName) Child(oInfo, sName).Trim
 
         Dim asSerials As String() = {fInput("sBIOSSN"), fInput("sESN"), fInput("sBBSN")}
         Dim oFound As Dictionary(Of String, String) = moRecords.FirstOrDefault(Function(r) String.Equals(r("sManufacturer"), fInput("sManufacturer"), StringComparison.OrdinalIgnoreCase) AndAlso asSerials.Contains(r("sSerialNumber"), StringComparer.OrdinalIgnoreCase))
@@ -102,18 +90,5 @@ Module WarrantyService
                                          w.WriteEndElement()
                                          w.WriteEndElement()
                                      End Sub)
-    End Sub
-
-    Private Sub WriteEnvelope(ByVal oContext As HttpListenerContext, ByVal iStatus As Integer, ByVal oBody As Action(Of XmlWriter))
-        oContext.Response.StatusCode = iStatus
-        oContext.Response.ContentType = "text/xml; charset=utf-8"
-        Using oWriter As XmlWriter = XmlWriter.Create(oContext.Response.OutputStream, New XmlWriterSettings With {.Encoding = New Text.UTF8Encoding(False)})
-            oWriter.WriteStartElement("soap", "Envelope", SoapNamespace)
-            oWriter.WriteStartElement("soap", "Body", SoapNamespace)
-            oBody(oWriter)
-            oWriter.WriteEndElement()
-            oWriter.WriteEndElement()
-        End Using
-        oContext.Response.Close()
     End Sub
 End Module

@@ -115,7 +115,7 @@ Public Class InstallTests
         Assert.Equal("CM_ABC", Settings("SQLDB"))
         Assert.Equal("Server=localhost,14334;Database=CM_ABC; Trusted_Connection=True;", Settings("SQLConnection"))
         Assert.Equal(Path.Combine(msSite, "SMS") & "\inboxes\auth\ddm.box", Settings("DDMBox"))
-        Assert.Contains(oLog, Function(s) s.StartsWith("SQL Version: WIRE SQL Server stand-in"))
+        Assert.Contains(oLog, Function(s) s.StartsWith("SQL Version: WIRE SQL Server substitute 1.0 (SQLite "))
         Assert.Contains("Base folder: ConfigMgr_ABC", oLog)
         Assert.Contains("Report Server URI: http://" & Environment.MachineName & "/ReportServer", oLog)
         Assert.Contains("...SCCM Version: CM16", oLog)
@@ -155,9 +155,70 @@ Public Class InstallTests
         Assert.Contains("<Property Name=""ResourceID"" Flags=""72"" Length=""400"">16777220</Property>", File.ReadAllText(Directory.GetFiles(Path.Combine(msSite, "SMS", "inboxes", "auth", "ddm.box"))(0)))
         Assert.True(File.Exists(Path.Combine(msInstall, "Setup", "Reports", "WIRE.eis")))
         Assert.Empty(Directory.GetDirectories(Path.Combine(msInstall, "Reports")))
+        ' W9: the reports on the report server stand-in, and the telemetry record.
+        Dim asCatalog As String() = Catalog()
+        Dim sSource As String = " DataSource CMSQL->/ConfigMgr_ABC/{5C6358F2-4BB6-4a1b-A16E-8D96795D8602}"
+        Assert.Contains("Folder /ConfigMgr_ABC/WIRE", asCatalog)
+        Assert.Contains(asCatalog, Function(l) l.StartsWith("Report /ConfigMgr_ABC/WIRE/WIRE Warranty" & sSource & " ("))
+        Assert.Contains(asCatalog, Function(l) l.StartsWith("Report /ConfigMgr_ABC/WIRE/Details/WIRE Warranty Details Hidden=True" & sSource & " ("))
+        Assert.Contains("PowerBIReport /ConfigMgr_ABC/WIRE/WIRE Warranty Dashboard (271 bytes)", asCatalog)
+        Assert.Matches("^sCompany=Contoso sErrors=False sLK=TEST-LICENCE-KEY sOSVer=\S.* sProduct=WIRE Setup sRBA=True sRemoteSQL=False sRemoteSSRS=True sSCCMVer=CM16 sSQLVer=WIRE SQL Server substitute 1.0 \(SQLite [0-9.]+\) - sVersion=1.0.0.0$", TelemetryRecords.Last)
         ' W10: the complete panel and Open Log File.
         Assert.Equal("Your Log file is located at: " & CStr(Setup("gsLogFileName")), sLogLabel)
         Assert.True(WaitFor(Function() File.Exists(Path.Combine(msTemp, "opened.log"))))
+    End Sub
+
+    ''' <summary>The report server stand-in's catalog, an item a line.</summary>
+    Private Function Catalog() As String()
+        Using oClient As New Net.WebClient
+            Return oClient.DownloadString("http://" & Environment.MachineName & "/ReportServer/catalog").Split({vbLf}, StringSplitOptions.RemoveEmptyEntries)
+        End Using
+    End Function
+
+    ''' <summary>The records the telemetry stand-in holds.</summary>
+    Private Function TelemetryRecords() As String()
+        Using oClient As New Net.WebClient
+            Return oClient.DownloadString("http://localhost:8086/").Split({vbLf}, StringSplitOptions.RemoveEmptyEntries)
+        End Using
+    End Function
+
+    ''' <summary>
+    ''' A second install run replaces the Power BI report and the SSRS reports, as the first left them.
+    ''' </summary>
+    <Fact>
+    Public Sub SecondInstallRunReplacesTheReports()
+        If InOwnInstall(Me, NameOf(SecondInstallRunReplacesTheReports), msTemp) Then Return
+        PrepareSetup()
+        OnUi(Sub()
+                 Setup("AssignVariables")
+                 Setup("ReadXMLFile")
+                 ' What the report panel leaves.
+                 CType(Setup("gsSRSConnect"), List(Of String)).Add("http://" & Environment.MachineName & "/ReportServer/ReportService2010.asmx")
+                 SetSetup("gsSRSFolder", "ConfigMgr_ABC")
+                 SetSetup("gsWIREFolderName", "WIRE")
+                 For iRun As Integer = 1 To 2
+                     Setup("CreateBIReports")
+                     Setup("CreateSSRSReports")
+                 Next
+             End Sub)
+        Dim oLog As List(Of String) = LogLines(CStr(Setup("gsLogFileName")))
+        Assert.Equal(2, oLog.Where(Function(s) s = "....Status Code: Created").Count)
+        Assert.Equal(2, oLog.Where(Function(s) s.StartsWith("...Hide report: ")).Count)
+        Assert.DoesNotContain(oLog, Function(s) s.Contains("Error"))
+    End Sub
+
+    ''' <summary>Telemetry: RBA is False only for CM12 and CM07; the SQL version up to its first "-".</summary>
+    <Theory>
+    <InlineData("CM12", "False")>
+    <InlineData("CM16", "True")>
+    Public Sub TelemetryRecordTellsRoleBasedAdministrationFromTheCMVersion(sVersion As String, sRBA As String)
+        If InOwnProcess(Me, NameOf(TelemetryRecordTellsRoleBasedAdministrationFromTheCMVersion), msTemp, False, sVersion, sRBA) Then Return
+        Setup("FindTempDirectory")
+        SetSetup("gsSCCMVer", sVersion)
+        SetSetup("msSQLVer", "Microsoft SQL Server 2019 (RTM) - 15.0.2000.5 (X64)")
+        Setup("SendTelemetryData")
+        Assert.Contains(" sRBA=" & sRBA & " ", TelemetryRecords.Last)
+        Assert.Contains(" sSQLVer=Microsoft SQL Server 2019 (RTM) - ", TelemetryRecords.Last)
     End Sub
 
     ''' <summary>

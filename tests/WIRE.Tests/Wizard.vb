@@ -102,7 +102,7 @@ Public Module Wizard
     Public Function Setup(sName As String, ParamArray aoArgs As Object()) As Object
         Dim oField As FieldInfo = moModule.GetField(sName, AnyMember)
         If oField IsNot Nothing Then Return oField.GetValue(Nothing)
-        Return moModule.GetMethod(sName, AnyMember).Invoke(Nothing, aoArgs)
+        Return moModule.GetMethods(AnyMember).Single(Function(m) m.Name = sName AndAlso m.GetParameters.Length = aoArgs.Length).Invoke(Nothing, aoArgs)
     End Function
 
     Public Sub SetSetup(sName As String, oValue As Object)
