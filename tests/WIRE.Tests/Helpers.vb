@@ -45,7 +45,7 @@ Public Module Helpers
         Dim oInfo As New ProcessStartInfo(If(sExe.EndsWith(".exe"), "mono", sExe))
         Dim asAll As New List(Of String)(asArgs)
         If sExe.EndsWith(".exe") Then asAll.Insert(0, sExe)
-        oInfo.Arguments = String.Join(" ", asAll.Select(Function(s) "'" & s.Replace("'", "'\''") & "'"))
+        oInfo.Arguments = ShellWords(asAll.ToArray)
         oInfo.UseShellExecute = False
         oInfo.EnvironmentVariables("MONO_IOMAP") = "all"
         oInfo.EnvironmentVariables("TMPDIR") = sTemp
@@ -92,7 +92,7 @@ Public Module Helpers
 
     Private Function RunInOwnProcess(sExe As String, oTest As Object, sMethod As String, sFolder As String, bEndsSetup As Boolean, aoArgs As Object()) As Boolean
         Dim asArgs As String() = {sExe, "--test", oTest.GetType.FullName, sMethod}.Concat(aoArgs.Select(Function(o) If(o Is Nothing, "<null>", o.ToString))).ToArray
-        Dim oInfo As New ProcessStartInfo("mono", String.Join(" ", asArgs.Select(Function(s) "'" & s.Replace("'", "'\''") & "'")))
+        Dim oInfo As New ProcessStartInfo("mono", ShellWords(asArgs))
         oInfo.UseShellExecute = False
         oInfo.RedirectStandardOutput = True
         oInfo.RedirectStandardError = True
@@ -141,7 +141,7 @@ Public Module Helpers
     ''' test holds the process; its PID is in sTemp/service.lock.
     ''' </summary>
     Public Function StartService(sTemp As String) As Process
-        Dim oInfo As New ProcessStartInfo("mono-service", "--no-daemon '-l:" & Path.Combine(sTemp, "service.lock") & "' '" & Path.Combine(BinDir, "WIREService.exe") & "'")
+        Dim oInfo As New ProcessStartInfo("mono-service", ShellWords("--no-daemon", "-l:" & Path.Combine(sTemp, "service.lock"), Path.Combine(BinDir, "WIREService.exe")))
         oInfo.UseShellExecute = False
         oInfo.EnvironmentVariables("MONO_IOMAP") = "all"
         oInfo.EnvironmentVariables("TMPDIR") = sTemp
@@ -153,6 +153,14 @@ Public Module Helpers
         Run("kill", sTemp, File.ReadAllText(Path.Combine(sTemp, "service.lock")).Trim)
         If Not oService.WaitForExit(30000) Then oService.Kill()
     End Sub
+
+    ''' <summary>
+    ''' Arguments for ProcessStartInfo, each kept whole: Mono splits them as a shell does, so each
+    ''' goes in single quotes.
+    ''' </summary>
+    Public Function ShellWords(ParamArray asWords As String()) As String
+        Return String.Join(" ", asWords.Select(Function(s) "'" & s.Replace("'", "'\''") & "'"))
+    End Function
 
     ''' <summary>The message texts of a CM-format log, in order.</summary>
     Public Function LogLines(sLog As String) As List(Of String)

@@ -22,7 +22,7 @@ Public Module RetryingProcessor
             Return 255
         Catch ex As IOException
         End Try
-        Dim oInfo As New ProcessStartInfo("mono", String.Join(" ", {sSelf.Replace("WIREProcessor.exe", "RealProcessor.exe")}.Concat(asArgs).Select(Function(s) "'" & s & "'")))
+        Dim oInfo As New ProcessStartInfo("mono", ShellWords({sSelf.Replace("WIREProcessor.exe", "RealProcessor.exe")}.Concat(asArgs).ToArray))
         oInfo.UseShellExecute = False
         Using oProcess As Process = Process.Start(oInfo)
             oProcess.WaitForExit()
