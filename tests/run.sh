@@ -5,7 +5,7 @@ set -eu
 cd "$(dirname "$0")/.."
 dotnet build WIRE.slnx -nologo -v:q
 work=$(mktemp -d /tmp/wire-tests.XXXXXX)
-export MONO_REGISTRY_PATH=$work/registry MONO_IOMAP=all
+export MONO_REGISTRY_PATH=$work/registry MONO_IOMAP=all FONTCONFIG_FILE=$PWD/WIRE/Setup/fonts.conf
 trap 'kill $(jobs -p) 2>/dev/null' EXIT
 
 mono stubs/WarrantyService/bin/Debug/net48/WarrantyService.exe > "$work/warranty.log" 2>&1 &

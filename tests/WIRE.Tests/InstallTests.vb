@@ -101,6 +101,7 @@ Public Class InstallTests
                  Click(f, "cmdNextProxy")
                  oPanels.Add(VisiblePanel(f))
                  sLogLabel = Find(Of Label)(f, "lblLog").Text
+                 Assert.True(Find(Of Panel)(f, "pnlComplete").ClientRectangle.Contains(Find(Of Button)(f, "cmdFinish").Bounds), "Finish lies outside the complete panel")
                  Click(f, "cmdOpen")
                  f.Close()
              End Sub)
