@@ -560,6 +560,7 @@ Public Class ServiceCode
         Else
             AddLine("LK is invalid. Warranties will not be processed", 3)
             ResetNextCheck()
+            ScheduleService()
         End If
 
     End Sub

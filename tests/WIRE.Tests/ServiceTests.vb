@@ -93,12 +93,13 @@ Public Class ServiceTests
 
     <Theory>
     <InlineData(-5, "LK is invalid. Warranties will not be processed")>
-    <InlineData(60, "Timer Set")>
-    Public Sub TickChecksTheLicenceOnlyAfterNextCheck(iMinutes As Integer, sLastLine As String)
+    <InlineData(60, "Timer expired")>
+    Public Sub TickChecksTheLicenceOnlyAfterNextCheck(iMinutes As Integer, sBeforeTimer As String)
         PrepareSite("SMSDM003")
         SetValues(WIREKey & "\Service", "NextCheck", Now.AddMinutes(iMinutes).ToString)
         CallService("TimerCallback")
-        Assert.Equal(sLastLine, ServiceLog.Last)
+        ' Either way the timer is armed again, after the refusal too.
+        Assert.Equal({sBeforeTimer, "Timer Set"}, ServiceLog.Skip(ServiceLog.Count - 2))
         If iMinutes < 0 Then AssertNextCheckADayOn()
     End Sub
 
