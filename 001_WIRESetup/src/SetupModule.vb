@@ -441,6 +441,7 @@ Module SetupModule
         If OurKey IsNot Nothing Then
             sLogFile = OurKey.GetValue("Local SMS Path") & "logs\WIRESetup.log"
             gsLogFileName = sLogFile
+            CheckForDirectoryAccess()
             Exit Sub
         End If
 
@@ -1731,7 +1732,8 @@ Module SetupModule
                                 msTempFile = gsDIR & "\bin\" & oSQLReader("ResourceID").ToString & ".txt"
                                 ' The file is opened in append mode. If the joins return several
                                 ' rows for one ResourceID, each row adds another block to the same
-                                ' file.
+                                ' file, once the writer of the row before has closed it.
+                                If WIREFile IsNot Nothing Then WIREFile.Close()
                                 WIREFile = My.Computer.FileSystem.OpenTextFileWriter(msTempFile, True)
                                 WIREFile.WriteLine(oSQLReader("ResourceID"))
                             End If
@@ -1800,9 +1802,9 @@ Module SetupModule
                 End Using
             End Using
 
-            ' If the query returns no row, WIREFile is still Nothing. Close then throws, and the
-            ' catch sets gbError and ends the application.
-            WIREFile.Close()
+            ' If the query returns no row, WIREFile is still Nothing and msTempFile stays unset, so
+            ' no processor is started.
+            If WIREFile IsNot Nothing Then WIREFile.Close()
             'Code above loops for every device there is should there be multiple devices on the same site. This will create one text file for every device.
             AddLine("...Info for site server collected.", CLogTypeInfo)
         Catch ex As Exception
@@ -2198,7 +2200,7 @@ Module SetupModule
                     ' Looping between each of the WIRE/ConfigurationMof/MOF_Edit nodes
                     For Each m_node In m_nodelist
                         sNumEdits = m_node.InnerText
-                        Dim objWriter As New System.IO.StreamWriter(sFilePath)
+                        Dim objWriter As New System.IO.StreamWriter(sFilePath, i > 1)
                         objWriter.WriteLine(sNumEdits)
                         objWriter.Close()
                     Next
@@ -2245,7 +2247,7 @@ Module SetupModule
 
                         For Each oEdit As Object In m_nodelist
                             sNumEdits = oEdit.InnerText
-                            Dim objWriter2 As New System.IO.StreamWriter(strFilePath)
+                            Dim objWriter2 As New System.IO.StreamWriter(strFilePath, i > 1)
                             objWriter2.WriteLine(sNumEdits)
                             objWriter2.Close()
                         Next
@@ -2335,7 +2337,7 @@ Module SetupModule
                     oReport.bHidden = m_node.Item("Hidden").InnerText
                     oReport.sFolder = m_node.Item("Folder").InnerText
 
-                    sNumber = m_node.Item("Link").InnerText
+                    sNumber = m_node.Item("Link")?.InnerText
 
                     ' Link is optional, and non-numeric text leaves iLink at 0.
                     If IsNumeric(sNumber) Then oReport.iLink = CInt(sNumber)
@@ -2415,8 +2417,9 @@ Module SetupModule
         AddLine("Unzipping", CLogTypeInfo)
         Try
             'Delete WIRE.zip if it already exists...to take care of multiple sessions of setup.
+            ' Only a package (.eis) takes its place: a second read in the same session keeps it.
             For Each sInfo In oFileInfo
-                If sInfo.Name = "WIRE.zip" Then
+                If sInfo.Name = "WIRE.zip" AndAlso oFileInfo.Any(Function(oFile) oFile.Extension = ".eis") Then
                     My.Computer.FileSystem.DeleteFile(sInfo.FullName)
                     AddLine("WIRE.zip file already existed and has been deleted", CLogTypeInfo)
                 End If

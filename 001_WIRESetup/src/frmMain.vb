@@ -378,7 +378,8 @@ Public Class frmMain
         Dim iIndex As Integer
         Dim bAtLeastOne As Boolean = False
         Try
-
+            ' The checked targets are taken afresh each time Next is clicked.
+            gsSRSConnect.Clear()
             For iIndex = 0 To lstSRSConnect.CheckedItems.Count - 1
                 ' Each checked URI gets "/ReportService2010.asmx" appended, so X becomes
                 ' X/ReportService2010.asmx.
@@ -509,10 +510,9 @@ Public Class frmMain
         picComplete.Top = 4
         picComplete.Left = Me.ClientSize.Width - picComplete.Width * 1.5
         Try
-            ' iCount is Count − 1, so the warning shows only for three or more report server URIs.
-            ' With 2 URIs, iCount is 1 and no message appears.
+            ' iCount is Count − 1, so the warning shows for two or more report server URIs.
             Dim iCount = gsReportServerURI.Count - 1
-            If iCount > 1 Then
+            If iCount > 0 Then
                 'If there is more than 1 reporting point, then MSFT requires a manual step to edit the sSQLCommand file (I think because of the dbname) 
 
                 MsgBox("A remote reporting point has been detected. A manual step is required to ensure that the Computer Details report works correctly. Please refer to the documentation for more details.", MsgBoxStyle.SystemModal, "Warning")

@@ -95,6 +95,11 @@ Public Class InstallTests
                  Click(f, "cmdNextProxy")
                  oPanels.Add(VisiblePanel(f))
                  asRefusals = Messages.ToArray
+                 ' Back to the report panel and on again: its checked servers are taken afresh.
+                 Click(f, "cmdBackProxy")
+                 oPanels.Add(VisiblePanel(f))
+                 Click(f, "cmdNextReport")
+                 oPanels.Add(VisiblePanel(f))
                  Find(Of TextBox)(f, "txtProxyURL").Text = "http://proxy.contoso.example:8080"
                  Find(Of TextBox)(f, "txtProxyUser").Text = "CONTOSO\proxyuser"
                  Find(Of TextBox)(f, "txtProxyPassword").Text = "Proxy-Pass1"
@@ -106,7 +111,7 @@ Public Class InstallTests
                  f.Close()
              End Sub)
 
-        Assert.Equal({"pnlTelemetry", "pnlOptions", "pnlCollection", "pnlCollection", "pnlReport", "pnlReport", "pnlProxy", "pnlProxy", "pnlComplete"}, oPanels)
+        Assert.Equal({"pnlTelemetry", "pnlOptions", "pnlCollection", "pnlCollection", "pnlReport", "pnlReport", "pnlProxy", "pnlProxy", "pnlReport", "pnlProxy", "pnlComplete"}, oPanels)
         Assert.Equal({"To continue, please select at least one collection", "At least one reporting point must be selected to continue.", "Please ensure the Proxy URL has the http prefix."}, asRefusals)
         Dim oLog As List(Of String) = LogLines(CStr(Setup("gsLogFileName")))
 
@@ -163,10 +168,44 @@ Public Class InstallTests
         Assert.Contains(asCatalog, Function(l) l.StartsWith("Report /ConfigMgr_ABC/WIRE/WIRE Warranty" & sSource & " ("))
         Assert.Contains(asCatalog, Function(l) l.StartsWith("Report /ConfigMgr_ABC/WIRE/Details/WIRE Warranty Details Hidden=True" & sSource & " ("))
         Assert.Contains("PowerBIReport /ConfigMgr_ABC/WIRE/WIRE Warranty Dashboard (271 bytes)", asCatalog)
+        Assert.Equal(1, oLog.Where(Function(s) s = "...Creating: WIRE Warranty").Count)
         Assert.Matches("^sCompany=Contoso sErrors=False sLK=TEST-LICENCE-KEY sOSVer=\S.* sProduct=WIRE Setup sRBA=True sRemoteSQL=False sRemoteSSRS=True sSCCMVer=CM16 sSQLVer=WIRE SQL Server substitute 1.0 \(SQLite [0-9.]+\) - sVersion=1.0.0.0$", TelemetryRecords.Last)
         ' W10: the complete panel and Open Log File.
         Assert.Equal("Your Log file is located at: " & CStr(Setup("gsLogFileName")), sLogLabel)
         Assert.True(WaitFor(Function() File.Exists(Path.Combine(msTemp, "opened.log"))))
+    End Sub
+
+    ''' <summary>
+    ''' The site server's own device file: a server with no inventory row yet is skipped, and one
+    ''' whose joins give two rows (two enclosures) gets its file and a processor run, whose DDR comes.
+    ''' </summary>
+    <Fact>
+    Public Sub SiteServerStepSkipsAServerWithoutInventoryAndTakesOneWithTwoEnclosures()
+        If InOwnInstall(Me, NameOf(SiteServerStepSkipsAServerWithoutInventoryAndTakesOneWithTwoEnclosures), msTemp) Then Return
+        PrepareSetup()
+        Using oConnection As New SqlClient.SqlConnection("Server=localhost,14334;Database=CM_ABC; Trusted_Connection=True;")
+            oConnection.Open()
+            Using oCommand As New SqlClient.SqlCommand("INSERT INTO v_R_System_Valid VALUES (@ResourceID, @Name, 1); INSERT INTO v_GS_SYSTEM_ENCLOSURE VALUES (@ResourceID, 'ENC-1'), (@ResourceID, 'ENC-2')", oConnection)
+                oCommand.Parameters.AddWithValue("@ResourceID", 16777230)
+                oCommand.Parameters.AddWithValue("@Name", "SRV-TWO-ENCLOSURES")
+                oCommand.ExecuteNonQuery()
+            End Using
+        End Using
+        OnUi(Sub()
+                 SetSetup("gsLicenseKey", "TEST-LICENCE-KEY")
+                 SetSetup("gsCompanyName", "Contoso")
+                 Setup("AssignVariables")
+                 For Each sServer As String In {"SRV-NO-INVENTORY", "SRV-TWO-ENCLOSURES"}
+                     SetSetup("gsSiteServer", sServer)
+                     Setup("SendToWIREProcessor")
+                 Next
+             End Sub)
+        Dim oLog As List(Of String) = LogLines(CStr(Setup("gsLogFileName")))
+        Assert.Equal({"ComputerName: SRV-TWO-ENCLOSURES", "ComputerName: SRV-TWO-ENCLOSURES"}, oLog.Where(Function(s) s.StartsWith("ComputerName: ")))
+        Assert.Equal(1, oLog.Where(Function(s) s = "...Info sent").Count)
+        Assert.DoesNotContain(oLog, Function(s) s.StartsWith("Error"))
+        Dim sBox As String = Path.Combine(msSite, "SMS", "inboxes", "auth", "ddm.box")
+        Assert.True(WaitFor(Function() Directory.GetFiles(sBox).Length = 1 AndAlso File.ReadAllText(Directory.GetFiles(sBox)(0)).Contains(">16777230</Property>")))
     End Sub
 
     ''' <summary>The report server stand-in's catalog, an item a line.</summary>
@@ -224,7 +263,8 @@ Public Class InstallTests
 
     ''' <summary>
     ''' A second run of setup finds its package again and appends the configuration MOF edit only
-    ''' once, keeping each original as a backup.
+    ''' once, keeping each original as a backup; also when the first read the package twice (Back from
+    ''' the collections panel, Next on the options panel).
     ''' </summary>
     <Fact>
     Public Sub SecondRunFindsThePackageAndAppendsTheEditOnce()
@@ -232,6 +272,7 @@ Public Class InstallTests
         PrepareSetup()
         OnUi(Sub()
                  Setup("AssignVariables")
+                 Setup("ReadXMLFile")
                  For iRun As Integer = 1 To 2
                      Setup("ReadXMLFile")
                      Assert.True(CBool(Setup("UpdateClientSettings")))
@@ -242,6 +283,24 @@ Public Class InstallTests
         Assert.Equal({"Configuration.mof", "ConfigurationBackup.mof", "ConfigurationBackup1.mof"}, Directory.GetFiles(sHinv).Select(Function(s) Path.GetFileName(s)).OrderBy(Function(s) s))
         Dim sEdited As String = ReadText("site", "SMS", "inboxes", "clifiles.src", "hinv", "Configuration.mof")
         Assert.Equal(1, sEdited.Split({"// End of ES_WIRE"}, StringSplitOptions.None).Length - 1)
-        Assert.DoesNotContain(LogLines(CStr(Setup("gsLogFileName"))), Function(s) s.StartsWith("Error in Unzip"))
+        Assert.DoesNotContain(LogLines(CStr(Setup("gsLogFileName"))), Function(s) s.StartsWith("Error in"))
+    End Sub
+
+    ''' <summary>Each of two configuration MOF edits and two smsdef MOF edits stands once in its file, also after a second read.</summary>
+    <Fact>
+    Public Sub EveryMOFEditOfThePackageIsWrittenOnce()
+        If InOwnProcess(Me, NameOf(EveryMOFEditOfThePackageIsWrittenOnce), msTemp, False) Then Return
+        Setup("FindTempDirectory")
+        SetSetup("gsDIR", msTemp)
+        Directory.CreateDirectory(Path.Combine(msTemp, "MOF"))
+        Dim oPackage As New XmlDocument
+        oPackage.LoadXml("<WIRE><ConfigurationMof><NumEdits>2</NumEdits><MOFVersion>1</MOFVersion><Mof1>// Edit A</Mof1><Mof2>// Edit B</Mof2></ConfigurationMof>" &
+                         "<smsdefMof><NumEdits>2</NumEdits><Mof1><MOF_Edit>// Class A</MOF_Edit></Mof1><Mof2><MOF_Edit>// Class B</MOF_Edit></Mof2></smsdefMof></WIRE>")
+        SetSetup("m_xmld", oPackage)
+        For iRun As Integer = 1 To 2
+            Setup("ReadMOFEdits")
+        Next
+        Assert.Equal({"// Edit A", "// Edit B"}, File.ReadAllLines(Path.Combine(msTemp, "MOF", "WIRE_Config.mof")))
+        Assert.Equal({"// Class A", "// Class B"}, File.ReadAllLines(Path.Combine(msTemp, "MOF", "WIRE.mof")))
     End Sub
 End Class
