@@ -27,7 +27,7 @@ Public Class ServiceCode
     Private moProcess5 As Process
     ''' <summary>
     ''' These are the busy flags for the five helper slots. A flag is set when its process starts
-    ''' and cleared only when that slot finds the queue empty.
+    ''' and cleared only when that slot finds the queue empty or its next helper fails to start.
     ''' </summary>
     Private mbProcess1 As Boolean = False
     Private mbProcess2 As Boolean = False
@@ -108,6 +108,7 @@ Public Class ServiceCode
             msLog3 = key.GetValue("Local SMS Path") & "logs\WIREService3.log" 'From Configuration Manager client
             msLog4 = key.GetValue("Local SMS Path") & "logs\WIREService4.log" 'From Configuration Manager client
             msLog5 = key.GetValue("Local SMS Path") & "logs\WIREService5.log" 'From Configuration Manager client
+            CheckForDirectoryAccess()
 
         Else
             '-----------------------------------------------------------------------------------------------------------------
@@ -124,8 +125,8 @@ Public Class ServiceCode
                 msLog4 = key.GetValue("Local SMS Path") & "logs\WIREService4.log" 'From Configuration Manager client
                 msLog5 = key.GetValue("Local SMS Path") & "logs\WIREService5.log" 'From Configuration Manager client
 
-                ' Write access is tested only in the 64-bit branch. If the test fails, the logs
-                ' move to the temp folder.
+                ' Write access is tested in both branches. If the test fails, the logs move to the
+                ' temp folder.
                 CheckForDirectoryAccess()
 
                 key.Close()
@@ -237,6 +238,9 @@ Public Class ServiceCode
         msLog5 = sTempFileName.Remove(iCount, iMove) & "\WIREService5.log" 'From TEMP
 
     End Sub
+    ' The exit handlers, the timer and the service's stop log from different threads: one writes
+    ' at a time, since a second open of the same log would throw.
+    <Runtime.CompilerServices.MethodImpl(Runtime.CompilerServices.MethodImplOptions.Synchronized)>
     Sub AddLine(ByVal Line As String, ByVal Type As Integer)
         '=================================================================================================================
         ' Purpose:      Adds a line to the log file for errors, warnings or information
@@ -270,7 +274,7 @@ Public Class ServiceCode
         CheckLogfile(lLogSize)
 
     End Sub
-    Private Sub CheckLogfile(ByVal logsize As Long)
+    Private Sub CheckLogfile(ByVal logsize As Long, Optional ByVal sLogFile As String = Nothing)
         '=================================================================================================================
         ' Purpose:      Controls the size of the log file.
         ' 			Gathers the file information of the log file and compares it to the max allowable size. If the size
@@ -278,9 +282,11 @@ Public Class ServiceCode
         '  
         ' 			Parameters
         '           logsize     - Maximum size (measured in bytes) of log file.
+        '           sLogFile    - The log file, the service's own log when not given.
         '=================================================================================================================
-        Dim sBackupLogFile As String = msLogFileName
-        Dim fLog As FileInfo = New FileInfo(msLogFileName)
+        If sLogFile Is Nothing Then sLogFile = msLogFileName
+        Dim sBackupLogFile As String = sLogFile
+        Dim fLog As FileInfo = New FileInfo(sLogFile)
         If fLog.Length > logsize Then
             ' The backup name replaces the last character with "_", so WIREService.log becomes
             ' WIREService.lo_. Only one backup is kept.
@@ -291,7 +297,7 @@ Public Class ServiceCode
             fbackup.Delete()
 
             'Rename original file
-            Dim f As New FileInfo(msLogFileName)
+            Dim f As New FileInfo(sLogFile)
             f.MoveTo(sBackupLogFile)
         End If
 
@@ -312,6 +318,7 @@ Public Class ServiceCode
         Years = Microsoft.VisualBasic.Year(CDate(sDate))
         Return Months & "-" & Days & "-" & Years
     End Function
+    <Runtime.CompilerServices.MethodImpl(Runtime.CompilerServices.MethodImplOptions.Synchronized)>
     Sub AddProcLine(ByVal Line As String, ByVal Type As Integer, ByVal sProcess As String)
         '=================================================================================================================
         ' Purpose:      Adds a line to the log file for errors, warnings or information
@@ -353,7 +360,7 @@ Public Class ServiceCode
                        """ thread=""" & sContext & _
                        """ file=""" & sFilePath & """>")
         sw.Close()
-        CheckLogfile(lLogSize)
+        CheckLogfile(lLogSize, fs.Name)
 
     End Sub
   Public Sub ScheduleService()
@@ -397,8 +404,8 @@ Public Class ServiceCode
 
         Try
       ' NextCheck is stored as text and parsed with CDate, so it is read with the current
-      ' culture's date format. If the key or value is missing, the exception is caught and logged
-      ' here.
+      ' culture's date format. If the key is missing or the text is no date, the exception is caught
+      ' and logged here, and another timer is armed.
       ' Keys are closed after use: Mono on Linux keeps an open key's values in memory and would not
       ' see what setup or an administrator writes while the service runs.
       Dim oKey As RegistryKey = Registry.LocalMachine.OpenSubKey("Software\Ralrato\Warranty Information Reporting Enterprise\Service", True)
@@ -413,6 +420,8 @@ Public Class ServiceCode
             End If
     Catch ex As Exception
       AddLine("Error in TimerCallback: " & ex.Message, 3)
+      ' The service goes on polling: the next tick reads NextCheck again.
+      ScheduleService()
     End Try
 
 
@@ -874,6 +883,9 @@ Public Class ServiceCode
 
 
   End Sub
+  ' The send loop and the exit handlers, which run on pool threads, share the queue, msTempFile,
+  ' msFileN and the busy flags: one of them runs at a time.
+  <Runtime.CompilerServices.MethodImpl(Runtime.CompilerServices.MethodImplOptions.Synchronized)>
   Private Sub SendWarrantyInfo()
     '=================================================================================================================
     ' Purpose:      Launches the communication process
@@ -950,16 +962,18 @@ Public Class ServiceCode
 
       Select Case i
         Case 1
+          If moProcess1 IsNot Nothing Then moProcess1.Dispose()
           moProcess1 = New Process()
           moProcess1.StartInfo = processInfo
           moProcess1.EnableRaisingEvents = True
           AddHandler moProcess1.Exited, AddressOf Process1Completed
           moProcess1.Start()
-          ' The slot is marked busy only after Start succeeds. If Start throws, the flag keeps its
-          ' previous value.
+          ' The slot is marked busy only after Start succeeds. If Start throws, the catch marks it
+          ' idle.
           mbProcess1 = True
           AddProcLine("Sending: " & msTempFile, 1, "1")
         Case 2
+          If moProcess2 IsNot Nothing Then moProcess2.Dispose()
           moProcess2 = New Process()
           moProcess2.StartInfo = processInfo
           moProcess2.EnableRaisingEvents = True
@@ -968,6 +982,7 @@ Public Class ServiceCode
           mbProcess2 = True
           AddProcLine("Sending: " & msTempFile, 1, "2")
         Case 3
+          If moProcess3 IsNot Nothing Then moProcess3.Dispose()
           moProcess3 = New Process()
           moProcess3.StartInfo = processInfo
           moProcess3.EnableRaisingEvents = True
@@ -976,6 +991,7 @@ Public Class ServiceCode
           mbProcess3 = True
           AddProcLine("Sending: " & msTempFile, 1, "3")
         Case 4
+          If moProcess4 IsNot Nothing Then moProcess4.Dispose()
           moProcess4 = New Process()
           moProcess4.StartInfo = processInfo
           moProcess4.EnableRaisingEvents = True
@@ -984,6 +1000,7 @@ Public Class ServiceCode
           mbProcess4 = True
           AddProcLine("Sending: " & msTempFile, 1, "4")
         Case 5
+          If moProcess5 IsNot Nothing Then moProcess5.Dispose()
           moProcess5 = New Process()
           moProcess5.StartInfo = processInfo
           moProcess5.EnableRaisingEvents = True
@@ -994,6 +1011,21 @@ Public Class ServiceCode
       End Select
     Catch ex As Exception
       AddLine("Error in SendProcess: " & ex.Message, 3)
+      ' A helper that did not start raises no exit event, so its slot is idle again. When no slot
+      ' is busy, the run is abandoned as after a failed query: the queue is emptied and the next
+      ' attempt pushed back 24 hours. The files stay in the processing folder for the next run.
+      Select Case i
+        Case 1 : mbProcess1 = False
+        Case 2 : mbProcess2 = False
+        Case 3 : mbProcess3 = False
+        Case 4 : mbProcess4 = False
+        Case 5 : mbProcess5 = False
+      End Select
+      If Not (mbProcess1 Or mbProcess2 Or mbProcess3 Or mbProcess4 Or mbProcess5) Then
+        msListofItems.Clear()
+        ResetNextCheck()
+        ScheduleService()
+      End If
     End Try
 
   End Sub
@@ -1055,6 +1087,7 @@ Public Class ServiceCode
 
   End Function
 
+  <Runtime.CompilerServices.MethodImpl(Runtime.CompilerServices.MethodImplOptions.Synchronized)>
   Private Sub Process1Completed()
     '=================================================================================================================
     ' Purpose:      Checks if any other information needs to be communicated 
@@ -1098,6 +1131,7 @@ Public Class ServiceCode
     End Try
 
   End Sub
+  <Runtime.CompilerServices.MethodImpl(Runtime.CompilerServices.MethodImplOptions.Synchronized)>
   Private Sub Process2Completed()
     '=================================================================================================================
     ' Purpose:      Checks if any other information needs to be communicated 
@@ -1136,6 +1170,7 @@ Public Class ServiceCode
 
 
   End Sub
+  <Runtime.CompilerServices.MethodImpl(Runtime.CompilerServices.MethodImplOptions.Synchronized)>
   Private Sub Process3Completed()
     '=================================================================================================================
     ' Purpose:      Checks the exit code of previously launch process and launches a followup process if needed
@@ -1172,6 +1207,7 @@ Public Class ServiceCode
       AddProcLine("Error in Process3Completed: " & ex.Message, 3, "3")
     End Try
   End Sub
+  <Runtime.CompilerServices.MethodImpl(Runtime.CompilerServices.MethodImplOptions.Synchronized)>
   Private Sub Process4Completed()
     '=================================================================================================================
     ' Purpose:      Checks the exit code of previously launch process and launches a followup process if needed
@@ -1209,6 +1245,7 @@ Public Class ServiceCode
     End Try
 
   End Sub
+  <Runtime.CompilerServices.MethodImpl(Runtime.CompilerServices.MethodImplOptions.Synchronized)>
   Private Sub Process5Completed()
     '=================================================================================================================
     ' Purpose:      Checks the exit code of previously launch process and launches a followup process if needed

@@ -94,11 +94,12 @@ Public Class ServiceTests
     <Theory>
     <InlineData(-5, "LK is invalid. Warranties will not be processed")>
     <InlineData(60, "Timer expired")>
-    Public Sub TickChecksTheLicenceOnlyAfterNextCheck(iMinutes As Integer, sBeforeTimer As String)
+    <InlineData(Nothing, "Error in TimerCallback: Object reference not set to an instance of an object")>
+    Public Sub TickChecksTheLicenceOnlyAfterNextCheck(iMinutes As Integer?, sBeforeTimer As String)
         PrepareSite("SMSDM003")
-        SetValues(WIREKey & "\Service", "NextCheck", Now.AddMinutes(iMinutes).ToString)
+        If iMinutes.HasValue Then SetValues(WIREKey & "\Service", "NextCheck", Now.AddMinutes(iMinutes.Value).ToString) Else ClearRegistry(WIREKey & "\Service")
         CallService("TimerCallback")
-        ' Either way the timer is armed again, after the refusal too.
+        ' Each way the timer is armed again, after the refusal and a NextCheck that can't be read too.
         Assert.Equal({sBeforeTimer, "Timer Set"}, ServiceLog.Skip(ServiceLog.Count - 2))
         If iMinutes < 0 Then AssertNextCheckADayOn()
     End Sub
@@ -129,6 +130,17 @@ Public Class ServiceTests
         Dim asSlots As String() = {ServiceLog("WIREService1"), ServiceLog("WIREService2")}.SelectMany(Function(l) l).ToArray
         Assert.Single(asSlots, Function(s) s.EndsWith("completed with Exit Code 255"))
         Assert.Equal({"16777222", "16777225"}, ResourceIDsInDDMBox)
+    End Sub
+
+    ''' <summary>No helper starts without the processor: the run ends with NextCheck moved and the timer armed.</summary>
+    <Fact>
+    Public Sub MissingProcessorEndsTheRunWithNextCheckMoved()
+        PrepareSite("ABC00012")
+        File.Delete(Path.Combine(msTemp, "WIRE", "bin", "WIREProcessor.exe"))
+        RunBehindTheLicence()
+        Assert.Contains(ServiceLog, Function(s) s.StartsWith("Error in SendProcess: "))
+        Assert.Equal("Timer Set", ServiceLog.Last)
+        AssertNextCheckADayOn()
     End Sub
 
     <Fact>
