@@ -164,8 +164,8 @@ Public Module WorkingCode
 
         ' Get the SMS Local Path
         BaseKey = Microsoft.Win32.RegistryKey.OpenBaseKey(RegistryHive.LocalMachine, RegistryView.Registry32)
-        ' The 32-bit registry view is tried first. When the key is found there, its path is
-        ' used without the write-access test that the 64-bit branch runs.
+        ' The 32-bit registry view is tried first. When the key is found there, its path gets the
+        ' same write-access test as in the 64-bit branch.
         BaseKey = BaseKey.OpenSubKey("SOFTWARE\Microsoft\SMS\Client\Configuration\Client Properties")
         If Not BaseKey Is Nothing Then
             ' Only /PROC values "1" to "5" set a log path. Any other value leaves gsProcLog
@@ -175,18 +175,23 @@ Public Module WorkingCode
                     ' "Local SMS Path" is joined directly to "logs\", so the stored value must
                     ' end with a backslash.
                     gsProcLog = BaseKey.GetValue("Local SMS Path") & "logs\WIREProc1.log"
+                    Call CheckForDirectoryAccess()
                     Exit Sub
                 Case "2"
                     gsProcLog = BaseKey.GetValue("Local SMS Path") & "logs\WIREProc2.log"
+                    Call CheckForDirectoryAccess()
                     Exit Sub
                 Case "3"
                     gsProcLog = BaseKey.GetValue("Local SMS Path") & "logs\WIREProc3.log"
+                    Call CheckForDirectoryAccess()
                     Exit Sub
                 Case "4"
                     gsProcLog = BaseKey.GetValue("Local SMS Path") & "logs\WIREProc4.log"
+                    Call CheckForDirectoryAccess()
                     Exit Sub
                 Case "5"
                     gsProcLog = BaseKey.GetValue("Local SMS Path") & "logs\WIREProc5.log"
+                    Call CheckForDirectoryAccess()
                     Exit Sub
             End Select
             Exit Sub
@@ -654,8 +659,8 @@ Public Module WorkingCode
             If gsWebService = "" Then
                 ' The defaults are WebService "WIRO" and SecurityType "https". Comparisons
                 ' elsewhere are case-sensitive: only "WIRE" picks WIRE and only "http" picks
-                ' the plain clients. ProcessReturnedData copies results only for exactly
-                ' "WIRE" or "WIRO".
+                ' the plain clients. Like the send step, ProcessReturnedData takes any value
+                ' other than "WIRE" as WIRO.
                 gsWebService = "WIRO"
             End If
         End If
@@ -820,7 +825,7 @@ Public Module WorkingCode
                 goWIREInput_Secure.sModel = goInput.sModel
                 goWIREInput_Secure.sMSSysModel = goInput.sMSSysModel
                 goWIREInput_Secure.sSecondModel = goInput.sSecondModel
-
+                Call AddProxyInfo()
                 goWIREOutput_Secure = goWIREWeb_Secure.GetWarrantyData(goWIREInput_Secure)
                 Call AddProcLine("...Data returned from WIRE", 1)
             End If
@@ -854,7 +859,7 @@ Public Module WorkingCode
                 Call AddProcLine("...Data returned from WIRO", 1)
             Else
                 Call AddProcLine("Sending Data to WIRO https", 1)
-
+                Call AddProxyInfo()
                 goWIROInput_Secure.Company = goInput.sCompany
                 goWIROInput_Secure.DeviceType = goInput.sDeviceType
                 goWIROInput_Secure.LKey = goInput.sLKey
@@ -927,7 +932,7 @@ Public Module WorkingCode
                     goOutput.sSWStatus = goWIREOutput_Secure.sSWStatus
                     goOutput.sVPC = goWIREOutput_Secure.bVPC
                 End If
-            Case "WIRO"
+            Case Else
                 If gsSecurity = "http" Then
                     goOutput.sDes = goWIROOutput.sDescription
                     goOutput.sDSC = goWIROOutput.iDataSourceCheck
@@ -977,9 +982,10 @@ Public Module WorkingCode
 
     End Sub
     ''' <summary>
-    ''' Only the plain http clients goWIREWeb and goWIROWeb are set here; the secure clients
-    ''' keep their defaults. With no proxy URL the service uses the current account's
-    ''' credentials. With a proxy URL the credentials go on the proxy instead.
+    ''' Credentials are set on the plain http clients goWIREWeb and goWIROWeb only; the secure
+    ''' clients keep their defaults. With no proxy URL the service uses the current account's
+    ''' credentials. With a proxy URL the credentials go on the proxy instead, which both the
+    ''' plain and the secure client of the service use.
     ''' </summary>
     Private Sub AddProxyInfo()
         'Read the config file for proxy information
@@ -995,6 +1001,7 @@ Public Module WorkingCode
             ProxyObject = New WebProxy(gsProxyURL)
             ProxyObject.Credentials = New NetworkCredential(gsProxyUsername, gsProxyPassword)
             goWIREWeb.Proxy = ProxyObject
+            goWIREWeb_Secure.Proxy = ProxyObject
         Else
             If gsProxyURL = "" Then
                 goWIROWeb.UseDefaultCredentials = True
@@ -1004,6 +1011,7 @@ Public Module WorkingCode
             ProxyObject = New WebProxy(gsProxyURL)
             ProxyObject.Credentials = New NetworkCredential(gsProxyUsername, gsProxyPassword)
             goWIROWeb.Proxy = ProxyObject
+            goWIROWeb_Secure.Proxy = ProxyObject
         End If
 
     End Sub
@@ -1013,7 +1021,7 @@ Public Module WorkingCode
 
     ''' <summary>
     ''' GetDDRLocation returns "NF" when the settings key cannot be opened. In that case no DDR
-    ''' is written and Main returns with the default exit code.
+    ''' is written and the program exits with code 2, as for a failed DDR.
     ''' </summary>
     Private Sub CreateDDR()
         Dim sDDMLocation As String
@@ -1059,6 +1067,8 @@ Public Module WorkingCode
                 'Set un-Successful return code
                 Environment.Exit(2)
             End Try
+        Else
+            Environment.Exit(2)
         End If
 
     End Sub

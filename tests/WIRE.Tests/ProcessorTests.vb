@@ -62,10 +62,18 @@ Public Class ProcessorTests
         End Get
     End Property
 
-    <Fact>
-    Public Sub NoTempFileExitsFourAndLogsWhyInTheTempFolder()
-        Assert.Equal(4, Run(Path.Combine(BinDir, "WIREProcessor.exe"), msTemp, "/PROC""1"""))
+    ''' <summary>
+    ''' No switches: exit 4, logged as process 1 in the temp folder, also where the client's logs folder
+    ''' can't be written (here it is missing).
+    ''' </summary>
+    <Theory>
+    <InlineData(False)>
+    <InlineData(True)>
+    Public Sub NoTempFileExitsFourAndLogsWhyInTheTempFolder(bClient As Boolean)
+        If bClient Then SetValues("SOFTWARE\Microsoft\SMS\Client\Configuration\Client Properties", "Local SMS Path", Path.Combine(msTemp, "client") & "/")
+        Assert.Equal(4, Run(Path.Combine(BinDir, "WIREProcessor.exe"), msTemp))
         Assert.Contains(LogLines, Function(s) s.StartsWith("Command line does not contain file path"))
+        Assert.Equal(bClient, LogLines.Contains("Current User does not have permissions to Local SMS Path."))
     End Sub
 
     <Theory>
@@ -104,6 +112,7 @@ Public Class ProcessorTests
     <InlineData("WIRE unreachable", 3)>
     <InlineData("WIRO unreachable", 4)>
     <InlineData("no ddm.box", 2)>
+    <InlineData("no settings", 2)>
     Public Sub FailureGivesItsExitCode(sCase As String, iExit As Integer)
         Dim sFile As String = DeviceFile("LENOVO", "PF1ABCDE", If(sCase = "twelve lines", 12, 13))
         Dim sExe As String = Path.Combine(BinDir, "WIREProcessor.exe")
@@ -116,22 +125,26 @@ Public Class ProcessorTests
                 sExe = Install("WIREProcessor_WIRO_httpss_WIRE_Service", "http://localhost:1/WIRE_Service.svc")
             Case "no ddm.box"
                 Directory.Delete(msDDMBox)
+            Case "no settings"
+                ClearRegistry(WIREKey)
         End Select
         Assert.Equal(iExit, Run(sExe, msTemp, "/TEMPFILE""" & sFile & """", "/PROC""1"""))
     End Sub
 
     ''' <summary>
-    ''' The http clients go through tinyproxy (started by tests/run.sh on 127.0.0.1:8899, basic
-    ''' authentication wireuser/wirepass) with the password the config holds encrypted. The service
-    ''' is named by this computer's name, as a request to localhost never goes through a proxy.
+    ''' The http and the https clients go through tinyproxy (started by tests/run.sh on 127.0.0.1:8899,
+    ''' basic authentication wireuser/wirepass) with the password the config holds encrypted. The
+    ''' service is named by this computer's name, as a request to localhost never goes through a proxy.
     ''' </summary>
     <Theory>
-    <InlineData("wirepass", 0)>
-    <InlineData("wrongpass", 4)>
-    Public Sub ProxyCarriesTheDecryptedPassword(sPassword As String, iExit As Integer)
+    <InlineData("http", "wirepass", 0)>
+    <InlineData("http", "wrongpass", 4)>
+    <InlineData("https", "wrongpass", 4)>
+    Public Sub ProxyCarriesTheDecryptedPassword(sSecurity As String, sPassword As String, iExit As Integer)
         Dim oWorkingCode As Type = Reflection.Assembly.LoadFrom(Path.Combine(BinDir, "WIREProcessor.exe")).GetType("WIREProcessor.WorkingCode")
         Dim sEncrypted As String = CStr(oWorkingCode.GetMethod("EncryptString128Bit").Invoke(Nothing, {sPassword, "<PROXY_PASSWORD_KEY>"}))
-        Dim sExe As String = Install("SecurityType", "http", "WIREProcessor_WIRO_https_WIRE_Service", "http://" & Environment.MachineName & ":8085/WIRO/WIRE_Service.svc", "ProxyURL", "http://127.0.0.1:8899", "ProxyUser", "wireuser", "ProxyPassword", sEncrypted)
+        Dim sService As String = "http://" & Environment.MachineName & ":8085/WIRO/WIRE_Service.svc"
+        Dim sExe As String = Install("SecurityType", sSecurity, "WIREProcessor_WIRO_https_WIRE_Service", sService, "WIREProcessor_WIRO_httpss_WIRE_Service", sService, "ProxyURL", "http://127.0.0.1:8899", "ProxyUser", "wireuser", "ProxyPassword", sEncrypted)
         Dim sFile As String = DeviceFile("LENOVO", "PF1ABCDE")
         Assert.Equal(iExit, Run(sExe, msTemp, "/TEMPFILE""" & sFile & """", "/PROC""1"""))
         Assert.Contains("...Proxy Password detected.", LogLines)
