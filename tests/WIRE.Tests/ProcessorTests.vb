@@ -142,7 +142,7 @@ Public Class ProcessorTests
     <InlineData("https", "wrongpass", 4)>
     Public Sub ProxyCarriesTheDecryptedPassword(sSecurity As String, sPassword As String, iExit As Integer)
         Dim oWorkingCode As Type = Reflection.Assembly.LoadFrom(Path.Combine(BinDir, "WIREProcessor.exe")).GetType("WIREProcessor.WorkingCode")
-        Dim sEncrypted As String = CStr(oWorkingCode.GetMethod("EncryptString128Bit").Invoke(Nothing, {sPassword, "<PROXY_PASSWORD_KEY>"}))
+        Dim sEncrypted As String = CStr(oWorkingCode.GetMethod("EncryptString128Bit").Invoke(Nothing, {sPassword, oWorkingCode.GetField("ProxyPasswordKey").GetValue(Nothing)}))
         Dim sService As String = "http://" & Environment.MachineName & ":8085/WIRO/WIRE_Service.svc"
         Dim sExe As String = Install("SecurityType", sSecurity, "WIREProcessor_WIRO_https_WIRE_Service", sService, "WIREProcessor_WIRO_httpss_WIRE_Service", sService, "ProxyURL", "http://127.0.0.1:8899", "ProxyUser", "wireuser", "ProxyPassword", sEncrypted)
         Dim sFile As String = DeviceFile("LENOVO", "PF1ABCDE")
