@@ -55,7 +55,7 @@ Public Class frmMain
 
     Private Function LicenseKeyFound() As Boolean
         '//Checks the registry location and puts the license key in a variable named "LicenseKey"
-        AddLine("Checking for existing License Key", 1)
+        AddLine("Checking for existing License Key", CLogTypeInfo)
         Try
             Dim regKey As Microsoft.Win32.RegistryKey
             Dim sVal As String
@@ -76,26 +76,26 @@ Public Class frmMain
                 Case "NoWebAccess"
                     'Unable to reach the licensing webservice.
                     If ParseInfoFromLicenseKey() Then
-                        AddLine("...License Key read from registry is valid", 1)
-                        AddLine("...CompanyName: " & gsCompanyName, 1)
+                        AddLine("...License Key read from registry is valid", CLogTypeInfo)
+                        AddLine("...CompanyName: " & gsCompanyName, CLogTypeInfo)
                         Return True
                     Else
-                        AddLine("...License Key in registry is invalid.", 3)
+                        AddLine("...License Key in registry is invalid.", CLogTypeError)
                         Return False
                     End If
                 Case "Valid"
-                    AddLine("...Ralrato Webservice returned that this LK is Valid", 1)
+                    AddLine("...Ralrato Webservice returned that this LK is Valid", CLogTypeInfo)
                     Return True
                 Case Else
                     'Either the LK is invalid or the account has run out of adds.
-                    AddLine("...Velvofen webservice returned: " & sVal, 2)
+                    AddLine("...Velvofen webservice returned: " & sVal, CLogTypeWarning)
                     'by everything to else, this includes if LK is no longer valid
                     Return False
             End Select
 
 
         Catch ex As Exception
-            AddLine("...There are no entries in the registry for WIRE Setup", 1)
+            AddLine("...There are no entries in the registry for WIRE Setup", CLogTypeInfo)
             Return False
         End Try
 
@@ -161,9 +161,9 @@ Public Class frmMain
         Try
             rtbText.LoadFile(gsDIR & "\TelemetryDisclosure.rtf")
             Me.Cursor = Cursors.Default
-            AddLine("Loaded Telemetry", 1)
+            AddLine("Loaded Telemetry", CLogTypeInfo)
         Catch ex As Exception
-            AddLine("Error in loading telemetry: " & ex.Message, 3)
+            AddLine("Error in loading telemetry: " & ex.Message, CLogTypeError)
         End Try
 
 
@@ -208,17 +208,17 @@ Public Class frmMain
 
     Private Sub cmdNextOptions_Click(sender As Object, e As EventArgs) Handles cmdNextOptions.Click
         gbUpdateClientSettings = chkClientSettings.Checked
-        AddLine("...Update Client Settings: " & gbUpdateClientSettings.ToString, 1)
+        AddLine("...Update Client Settings: " & gbUpdateClientSettings.ToString, CLogTypeInfo)
         gbCreateBI = chkCreateBI.Checked
-        AddLine("...Create BI Reports: " & gbCreateBI.ToString, 1)
+        AddLine("...Create BI Reports: " & gbCreateBI.ToString, CLogTypeInfo)
         gbCreateSSRS = chkCreateSSRS.Checked
-        AddLine("...Create SSRS Reports: " & gbCreateSSRS.ToString, 1)
+        AddLine("...Create SSRS Reports: " & gbCreateSSRS.ToString, CLogTypeInfo)
         ' The checkbox means "do not create", so the flag is its negation. The box starts checked,
         ' so RBA reports are off by default.
         gbCreateRBA = Not chkNoRBAC.Checked
-        AddLine("...Create RBAC Reports: " & gbCreateRBA.ToString, 1)
+        AddLine("...Create RBAC Reports: " & gbCreateRBA.ToString, CLogTypeInfo)
         gbProxy = chkProxy.Checked
-        AddLine("...Proxy Required: " & gbProxy.ToString, 1)
+        AddLine("...Proxy Required: " & gbProxy.ToString, CLogTypeInfo)
 
         ReadXMLFile()
 
@@ -266,7 +266,7 @@ Public Class frmMain
             picCollection.Left = Me.ClientSize.Width - picCollection.Width * 1.5
 
         Catch ex As Exception
-            AddLine("Error in querying Collections: " & ex.Message, 3)
+            AddLine("Error in querying Collections: " & ex.Message, CLogTypeError)
             MsgBox("Error in querying Collections. See log file for details. Setup will not continue")
             gbError = True
             CloseApplication()
@@ -291,20 +291,20 @@ Public Class frmMain
         Dim sCollectID As String = ""
 
         Try
-            AddLine("Collections selected: ", 1)
+            AddLine("Collections selected: ", CLogTypeInfo)
             For Each sCheckItem In lstCollect.CheckedItems
 
                 ' Every list item was added from moCollections, so this lookup finds a match for
                 ' any checked item.
                 moCollections.TryGetValue(sCheckItem, sCollectID)
                 asCollect.Add(sCollectID)
-                AddLine("..." + sCheckItem, 1)
+                AddLine("..." + sCheckItem, CLogTypeInfo)
 
             Next
             ' With nothing checked, OK returns to this panel and Cancel closes the setup.
             If asCollect.Count = 0 Then
                 If MsgBox("To continue, please select at least one collection", MsgBoxStyle.OkCancel) = MsgBoxResult.Cancel Then
-                    AddLine("The user cancelled out of the setup. ", 2)
+                    AddLine("The user cancelled out of the setup. ", CLogTypeWarning)
                     gbCancel = True
                     CloseApplication()
                 End If
@@ -327,7 +327,7 @@ Public Class frmMain
             End If
 
         Catch ex As Exception
-            AddLine("Error in btnNextCollect: " & ex.Message, 3)
+            AddLine("Error in btnNextCollect: " & ex.Message, CLogTypeError)
             MsgBox("Error in Collections. See log file for details. Setup will not continue")
             gbError = True
             CloseApplication()
@@ -357,7 +357,7 @@ Public Class frmMain
             txtPort.Text = gsPort
 
         Catch ex As Exception
-            AddLine("Error in LoadReportInfo: " & ex.Message, 3)
+            AddLine("Error in LoadReportInfo: " & ex.Message, CLogTypeError)
         End Try
         DisplayPanel("pnlReport")
         picReport.Top = 4
@@ -384,7 +384,7 @@ Public Class frmMain
                 ' Each checked URI gets "/ReportService2010.asmx" appended, so X becomes
                 ' X/ReportService2010.asmx.
                 gsSRSConnect.Add(lstSRSConnect.CheckedItems(iIndex) + "/ReportService2010.asmx")
-                AddLine("SRS Connect: " & gsSRSConnect.Item(iIndex), 1)
+                AddLine("SRS Connect: " & gsSRSConnect.Item(iIndex), CLogTypeInfo)
                 bAtLeastOne = True
             Next
 
@@ -407,7 +407,7 @@ Public Class frmMain
             End If
 
         Catch ex As Exception
-            AddLine("Error in cmdNextReport: " & ex.Message, 3)
+            AddLine("Error in cmdNextReport: " & ex.Message, CLogTypeError)
         End Try
 
     End Sub
@@ -425,7 +425,7 @@ Public Class frmMain
             gsWIREFolderName = sURL.Substring(pos + 1)
 
         Catch ex As Exception
-            AddLine("Error in Remove Folder: " & ex.Message, 3)
+            AddLine("Error in Remove Folder: " & ex.Message, CLogTypeError)
             gbError = True
         End Try
     End Sub
@@ -464,7 +464,7 @@ Public Class frmMain
     Private Sub LoadProgress()
         ' Thirty steps per selected report target, so 2 targets give a Maximum of 60. With no
         ' targets the Maximum is 0.
-        prgBar.Maximum = Math.Truncate(CDec(30 * gsSRSConnect.Count))
+        prgBar.Maximum = 30 * gsSRSConnect.Count
         lnkLog.Text = gsLogFileName
         lnkLog.Refresh()
         DisplayPanel("pnlProgress")
