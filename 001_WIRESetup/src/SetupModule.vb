@@ -463,7 +463,7 @@ Module SetupModule
         AddLine("Version: " & gsVersion, CLogTypeInfo)
         AddLine("Ralrato Inc.", CLogTypeInfo)
         AddLine(" ", CLogTypeInfo)
-        AddLine("Date: " & CType(System.DateTime.Now, String), CLogTypeInfo)
+        AddLine("Date: " & Date.Now, CLogTypeInfo)
         AddLine(" ", CLogTypeInfo)
         AddLine("Computer Name: " & My.Computer.Name, CLogTypeInfo)
         AddLine("OS (Enviroment): " & Environment.Version.ToString, CLogTypeInfo)
@@ -1370,16 +1370,16 @@ Module SetupModule
     End Sub
 
     ''' <summary>
-    ''' Polls for sViewName until it exists, the user answers No (MsgBoxResult.No = 7), or five
+    ''' Polls for sViewName until it exists, the user answers No, or five
     ''' attempts have run. Each wait triggers machine policy and hardware inventory and then sleeps
     ''' 60 seconds, so a full run blocks for about five minutes plus prompts.
     ''' </summary>
     Private Sub CheckForSQLView(sViewName As String)
-        Dim sResponse As MsgBoxResult = 6
+        Dim sResponse As MsgBoxResult = MsgBoxResult.Yes
         Dim iOuter As Int32
         Try
             mbCreated = False
-            Do Until sResponse = 7 Or mbCreated = True Or iOuter = 5
+            Do Until sResponse = MsgBoxResult.No Or mbCreated = True Or iOuter = 5
                 msSQL = "Select * from " & sViewName
                 ExecuteSQLStmt(sViewName)
                 iOuter += 1 ' This seems to exit out of the loop after 5 times should the views fail to be created.
@@ -1388,7 +1388,7 @@ Module SetupModule
                 Else
                     AddLine(sViewName & " View does not exist.", CLogTypeInfo)
                     sResponse = MsgBox(sViewName & " view does not exist yet. Would you like to wait for the view to be created?", MsgBoxStyle.YesNo)
-                    If sResponse = 7 Then
+                    If sResponse = MsgBoxResult.No Then
                         MsgBox("Reports will not be created until the view exists. Please re-run this setup to create reports once the view exists.")
                         AddLine("Reports will not be created until the view exists. Please re-run this setup to create reports once the view exists.", CLogTypeWarning)
                         AddLine("User has decided not to wait for view to be created so has unselected the Create Reports checkbox.", CLogTypeWarning)
