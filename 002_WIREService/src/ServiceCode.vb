@@ -12,7 +12,7 @@ Public Class ServiceCode
     Private msVersion As String = My.Application.Info.Version.ToString
     Private msCurrentUser As String
     ''' <summary>
-    ''' mbSetup is never read in the code shown.
+    ''' mbSetup is never read.
     ''' </summary>
     Private mbSetup As Boolean = True
     Private msLK As String
@@ -254,10 +254,10 @@ Public Class ServiceCode
         Dim sw As StreamWriter = New StreamWriter(fs)
         ' FileMode.OpenOrCreate opens the file at offset 0. Seeking to the end is what makes each
         ' write append instead of overwriting earlier lines.
-        sw.BaseStream.Seek(0, SeekOrigin.[End])
-        Dim sComponent As String = My.Application.[Info].AssemblyName
+        sw.BaseStream.Seek(0, SeekOrigin.End)
+        Dim sComponent As String = My.Application.Info.AssemblyName
         Dim sContext As String = "0"
-        Dim sFilePath As String = My.Application.[Info].DirectoryPath
+        Dim sFilePath As String = My.Application.Info.DirectoryPath
         Dim lLogSize As Long = 2000000
         'Keep the size under 2MB
         sw.WriteLine("<![LOG[" & Line & "]LOG]!><time=""" & Right("0" & Hour(Now), 2) & ":" & Right("0" & Minute(Now), 2) & _
@@ -344,10 +344,10 @@ Public Class ServiceCode
         End Select
 
         Dim sw As StreamWriter = New StreamWriter(fs)
-        sw.BaseStream.Seek(0, SeekOrigin.[End])
-        Dim sComponent As String = My.Application.[Info].AssemblyName
+        sw.BaseStream.Seek(0, SeekOrigin.End)
+        Dim sComponent As String = My.Application.Info.AssemblyName
         Dim sContext As String = System.Threading.Thread.CurrentThread.ToString()
-        Dim sFilePath As String = My.Application.[Info].DirectoryPath
+        Dim sFilePath As String = My.Application.Info.DirectoryPath
         Dim lLogSize As Long = 2000000
 
         'Keep the size under 2MB
