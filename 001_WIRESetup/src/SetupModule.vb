@@ -433,14 +433,12 @@ Module SetupModule
     ''' the value must end in "\".
     ''' </summary>
     Public Sub GetLogFilePath()
-        Dim sLogFile As String
         Dim OurKey As Microsoft.Win32.RegistryKey
 
         OurKey = Microsoft.Win32.RegistryKey.OpenBaseKey(Microsoft.Win32.RegistryHive.LocalMachine, Microsoft.Win32.RegistryView.Registry32)
         OurKey = OurKey.OpenSubKey("SOFTWARE\Microsoft\SMS\Client\Configuration\Client Properties")
         If OurKey IsNot Nothing Then
-            sLogFile = OurKey.GetValue("Local SMS Path") & "logs\WIRESetup.log"
-            gsLogFileName = sLogFile
+            gsLogFileName = OurKey.GetValue("Local SMS Path") & "logs\WIRESetup.log"
             CheckForDirectoryAccess()
             Exit Sub
         End If
@@ -448,8 +446,7 @@ Module SetupModule
         OurKey = Microsoft.Win32.RegistryKey.OpenBaseKey(Microsoft.Win32.RegistryHive.LocalMachine, Microsoft.Win32.RegistryView.Registry64)
         OurKey = OurKey.OpenSubKey("SOFTWARE\Microsoft\SMS\Client\Configuration\Client Properties")
         If OurKey IsNot Nothing Then
-            sLogFile = OurKey.GetValue("Local SMS Path", "") & "logs\WIRESetup.log"
-            gsLogFileName = sLogFile
+            gsLogFileName = OurKey.GetValue("Local SMS Path", "") & "logs\WIRESetup.log"
             CheckForDirectoryAccess()
             OurKey.Close()
         Else
@@ -493,7 +490,6 @@ Module SetupModule
     ''' GetTempFileName also creates that empty temp file.
     ''' </summary>
     Private Sub FindTempDirectory()
-        Dim sLogFile As String
         Dim sNewFile As String
         Dim sLoc As String
         Dim value As String
@@ -512,8 +508,7 @@ Module SetupModule
 
         sLoc = sNewFile.Remove(iIndex, iLength)
 
-        sLogFile = sLoc & "\WIRESetup.log"
-        gsLogFileName = sLogFile
+        gsLogFileName = sLoc & "\WIRESetup.log"
     End Sub
 
     ''' <summary>
@@ -604,13 +599,11 @@ Module SetupModule
     Public Sub GetDirectoryPath()
         Try
             Dim sLoc As String
-            Dim slastSlash As String
             Dim iFind As Integer
 
             sLoc = Application.StartupPath
             iFind = sLoc.LastIndexOf(Path.DirectorySeparatorChar & "Setup")
-            slastSlash = sLoc.Substring(0, iFind)
-            gsDIR = slastSlash
+            gsDIR = sLoc.Substring(0, iFind)
             AddLine("...File Path: " & gsDIR, CLogTypeInfo)
         Catch ex As Exception
             AddLine("Error in GetDirectoryPath: " & ex.Message, CLogTypeError)
@@ -780,8 +773,6 @@ Module SetupModule
         'Renaming original file in case they want to undo the change. No point in backing it up to a different file without adding to the end of another config.mof
         'will be referenced below
         'The edited file is put in the name of the original file so that it will be read by default
-        Dim str As String
-        str = msPathToEdit
         Try
             My.Computer.FileSystem.RenameFile(msPathToEdit, "ConfigurationEdited.mof")
         Catch ex As Exception
@@ -806,7 +797,7 @@ Module SetupModule
             End Try
         Next
         If blnFileRenamed = False Then
-            My.Computer.FileSystem.DeleteFile(str)
+            My.Computer.FileSystem.DeleteFile(msPathToEdit)
             My.Computer.FileSystem.RenameFile(msPath, "ConfigurationBackup.mof")
         End If
 
@@ -1442,7 +1433,7 @@ Module SetupModule
     ''' mbConnectedToRP is set by SetupReportServer for the current URL.
     ''' </summary>
     Private Sub CreateSSRSReports()
-        Dim y As String
+        Dim sFolder As String
         Dim iArrayItem As Integer
 
         AddLine("Creating SSRS Reports", CLogTypeInfo)
@@ -1458,7 +1449,7 @@ Module SetupModule
                         AddLine("...Creating: " & gLListofReports(iArrayItem).sName, CLogTypeInfo)
                         If gLListofReports(iArrayItem).sFolder <> "" Then
                             AddLine("...Folder: " & gLListofReports(iArrayItem).sFolder, CLogTypeInfo)
-                            y = gsSRSFolder
+                            sFolder = gsSRSFolder
                             ' gsSRSFolder is extended for this call only, so CreateReportFolder
                             ' creates the subfolder inside the WIRE folder. With gsSRSFolder
                             ' "ConfigMgr_ABC", WIRE folder "WIRE" and folder "Hardware", the
@@ -1466,20 +1457,20 @@ Module SetupModule
                             ' restores it because every other path starts with gsSRSFolder.
                             gsSRSFolder = gsSRSFolder & "/" & gsWIREFolderName
                             CreateReportFolder(gLListofReports(iArrayItem).sFolder)
-                            gsSRSFolder = y
-                            y = gsWIREFolderName & "/" & gLListofReports(iArrayItem).sFolder
+                            gsSRSFolder = sFolder
+                            sFolder = gsWIREFolderName & "/" & gLListofReports(iArrayItem).sFolder
                         Else
-                            y = gsWIREFolderName
+                            sFolder = gsWIREFolderName
                         End If
                         frmMain.IncrementProgress("Creating: " & gLListofReports(iArrayItem).sName)
-                        CreateSSRSReports(gLListofReports(iArrayItem).sName, y)
+                        CreateSSRSReports(gLListofReports(iArrayItem).sName, sFolder)
                         If gLListofReports(iArrayItem).bHidden Then
                             AddLine("Hiding Report: " & gLListofReports(iArrayItem).sName, CLogTypeInfo)
-                            ' y already holds "WIRE/Hardware", so the path is
+                            ' sFolder already holds "WIRE/Hardware", so the path is
                             ' "/ConfigMgr_ABC/WIRE/Hardware/<name>". HideReport catches only
                             ' SoapException. Any other error reaches the catch below, which sets
                             ' gbError and stops the remaining reports.
-                            HideReport("/" & gsSRSFolder & "/" & y & "/" & gLListofReports(iArrayItem).sName)
+                            HideReport("/" & gsSRSFolder & "/" & sFolder & "/" & gLListofReports(iArrayItem).sName)
                         End If
                     Next
                 End If
@@ -1545,7 +1536,6 @@ Module SetupModule
     ''' </summary>
     Private Sub SetReportDataSources(sReportName As String)
         Dim sSrvPath As String
-        Dim reportDatasource As String = sReportName
         Dim dataSources(0) As DataSource
         Try
 
@@ -1559,7 +1549,7 @@ Module SetupModule
             dataSources(0).Item = dataSrcReference
             Dim sources As DataSource() = moRS2010.GetItemDataSources(sReportName)
             dataSources(0).Name = sources(0).Name
-            moRS2010.SetItemDataSources(reportDatasource, dataSources)
+            moRS2010.SetItemDataSources(sReportName, dataSources)
 
         Catch ex As Exception
             AddLine("Error handle triggered in SetReportDataSource." & ex.Message, CLogTypeError)
@@ -1573,9 +1563,8 @@ Module SetupModule
         hiddenProp.Name = "Hidden"
         hiddenProp.Value = "True"
         props(0) = hiddenProp
-        Dim path As String = sPath
         Try
-            moRS2010.SetProperties(path, props)
+            moRS2010.SetProperties(sPath, props)
             AddLine("...Hide report: " & sPath, CLogTypeInfo)
 
         Catch e As Web.Services.Protocols.SoapException
@@ -1683,45 +1672,45 @@ Module SetupModule
     ''' SecondModel, BIOSDate, IMEI, DeviceType. WIREProcessor reads the file in that order.
     ''' </summary>
     Private Sub QuerySQLForInfo()
-        Dim sWriteLine As String
+        Dim sSQLQuery As String
         Dim WIREFile As StreamWriter = Nothing
-        sWriteLine = ""
+        sSQLQuery = ""
         frmMain.IncrementProgress("Collecting Site Server Warranty")
         AddLine("Collecting Site Server Info to send to WIRE for processing", CLogTypeInfo)
         Try
             'Initial query
-            sWriteLine = sWriteLine & "Select "
-            sWriteLine = sWriteLine & "R.ResourceID as 'ResourceID', "
-            sWriteLine = sWriteLine & "R.Netbios_Name0 as 'ComputerName',  "
-            sWriteLine = sWriteLine & "CS.Model0 as 'CS Model', "
-            sWriteLine = sWriteLine & "CS.Manufacturer0 as 'CS Manufacturer', "
-            sWriteLine = sWriteLine & "CSP.IdentifyingNumber0 as 'SN', "
-            sWriteLine = sWriteLine & "BB.SerialNumber0 as 'BBSN', "
-            sWriteLine = sWriteLine & "Se.SerialNumber0 as 'ESN', "
-            sWriteLine = sWriteLine & "BIOS.SerialNumber0 as 'BIOSSN', "
-            sWriteLine = sWriteLine & "case R.Client_Type0 "
-            sWriteLine = sWriteLine & "When 1 then 'Computer' "
-            sWriteLine = sWriteLine & "Else 'Unknown' "
-            sWriteLine = sWriteLine & "end as 'DeviceType', "
-            sWriteLine = sWriteLine & "'IMEI' as 'IMEI', "
-            sWriteLine = sWriteLine & "'MSSYSmodel' as 'MSSYSModel', "
-            sWriteLine = sWriteLine & "CSP.Name0 as 'SecondModel', "
-            sWriteLine = sWriteLine & "BIOS.ReleaseDate0 as 'BIOSDate' "
-            sWriteLine = sWriteLine & "from "
-            sWriteLine = sWriteLine & "dbo.v_R_System_Valid R "
-            sWriteLine = sWriteLine & "left outer join dbo.v_GS_COMPUTER_SYSTEM CS on R.ResourceID = CS.ResourceID "
-            sWriteLine = sWriteLine & "left outer join dbo.v_GS_COMPUTER_SYSTEM_PRODUCT CSP on R.ResourceID = CSP.ResourceID "
-            sWriteLine = sWriteLine & "left outer join dbo.v_GS_BASEBOARD BB on R.ResourceID = BB.ResourceID "
-            sWriteLine = sWriteLine & "left outer join dbo.v_GS_SYSTEM_ENCLOSURE SE on R.ResourceID = SE.ResourceID "
-            sWriteLine = sWriteLine & "left outer join dbo.v_GS_PC_BIOS BIOS on R.ResourceID = BIOS.ResourceID "
+            sSQLQuery = sSQLQuery & "Select "
+            sSQLQuery = sSQLQuery & "R.ResourceID as 'ResourceID', "
+            sSQLQuery = sSQLQuery & "R.Netbios_Name0 as 'ComputerName',  "
+            sSQLQuery = sSQLQuery & "CS.Model0 as 'CS Model', "
+            sSQLQuery = sSQLQuery & "CS.Manufacturer0 as 'CS Manufacturer', "
+            sSQLQuery = sSQLQuery & "CSP.IdentifyingNumber0 as 'SN', "
+            sSQLQuery = sSQLQuery & "BB.SerialNumber0 as 'BBSN', "
+            sSQLQuery = sSQLQuery & "Se.SerialNumber0 as 'ESN', "
+            sSQLQuery = sSQLQuery & "BIOS.SerialNumber0 as 'BIOSSN', "
+            sSQLQuery = sSQLQuery & "case R.Client_Type0 "
+            sSQLQuery = sSQLQuery & "When 1 then 'Computer' "
+            sSQLQuery = sSQLQuery & "Else 'Unknown' "
+            sSQLQuery = sSQLQuery & "end as 'DeviceType', "
+            sSQLQuery = sSQLQuery & "'IMEI' as 'IMEI', "
+            sSQLQuery = sSQLQuery & "'MSSYSmodel' as 'MSSYSModel', "
+            sSQLQuery = sSQLQuery & "CSP.Name0 as 'SecondModel', "
+            sSQLQuery = sSQLQuery & "BIOS.ReleaseDate0 as 'BIOSDate' "
+            sSQLQuery = sSQLQuery & "from "
+            sSQLQuery = sSQLQuery & "dbo.v_R_System_Valid R "
+            sSQLQuery = sSQLQuery & "left outer join dbo.v_GS_COMPUTER_SYSTEM CS on R.ResourceID = CS.ResourceID "
+            sSQLQuery = sSQLQuery & "left outer join dbo.v_GS_COMPUTER_SYSTEM_PRODUCT CSP on R.ResourceID = CSP.ResourceID "
+            sSQLQuery = sSQLQuery & "left outer join dbo.v_GS_BASEBOARD BB on R.ResourceID = BB.ResourceID "
+            sSQLQuery = sSQLQuery & "left outer join dbo.v_GS_SYSTEM_ENCLOSURE SE on R.ResourceID = SE.ResourceID "
+            sSQLQuery = sSQLQuery & "left outer join dbo.v_GS_PC_BIOS BIOS on R.ResourceID = BIOS.ResourceID "
             'Where statement to return one device for each machine.
-            sWriteLine = sWriteLine & "Where "
-            sWriteLine = sWriteLine & "R.Netbios_Name0 = @SiteServer"
+            sSQLQuery = sSQLQuery & "Where "
+            sSQLQuery = sSQLQuery & "R.Netbios_Name0 = @SiteServer"
 
             'SQL information to read information
             Using oSQLConnection As New SqlConnection(msSQLConnectionString)
                 oSQLConnection.Open()
-                Using oSQLCommand As New SqlCommand(sWriteLine, oSQLConnection)
+                Using oSQLCommand As New SqlCommand(sSQLQuery, oSQLConnection)
                     oSQLCommand.Parameters.AddWithValue("@SiteServer", If(gsSiteServer, ""))
                     Using oSQLReader As SqlDataReader = oSQLCommand.ExecuteReader()
                         While (oSQLReader.Read())
@@ -2027,13 +2016,13 @@ Module SetupModule
             'Query to find out the version and build number of the site server
             sConfigPath = ""
             sQuery = "Select Version, BuildNumber from sms_site"
-            Dim oSMS_SCI_SysResUse As New System.Management.ManagementObjectSearcher(sScope, sQuery)
+            Dim oSMS_Site As New System.Management.ManagementObjectSearcher(sScope, sQuery)
             Dim SMS_SiteCollection As System.Management.ManagementObjectCollection
-            SMS_SiteCollection = oSMS_SCI_SysResUse.Get
+            SMS_SiteCollection = oSMS_Site.Get
             If Not SMS_SiteCollection Is Nothing Then
-                For Each Props As System.Management.ManagementObject In SMS_SiteCollection
-                    sConfigPath = Props.Item("Version")
-                    BuildNumber = Props.Item("BuildNumber")
+                For Each SMS_Siteobject As System.Management.ManagementObject In SMS_SiteCollection
+                    sConfigPath = SMS_Siteobject.Item("Version")
+                    BuildNumber = SMS_Siteobject.Item("BuildNumber")
                 Next
             End If
 
@@ -2045,8 +2034,8 @@ Module SetupModule
                 Dim oSMS_SiteAndSubSites As New System.Management.ManagementObjectSearcher(sScope, sQuery)
                 SMS_SiteCollection = oSMS_SiteAndSubSites.Get
                 If Not SMS_SiteCollection Is Nothing Then
-                    For Each Props As System.Management.ManagementObject In SMS_SiteCollection
-                        sConfigPath = Props.Item("Version")
+                    For Each SMS_Siteobject As System.Management.ManagementObject In SMS_SiteCollection
+                        sConfigPath = SMS_Siteobject.Item("Version")
                     Next
                 End If
 
