@@ -291,7 +291,7 @@ Public Module WorkingCode
         Dim sApplication As String
         Dim sThread As String
         Dim sFile As String
-        Dim sLogSize As Integer
+        Dim iLogSize As Integer
         ' The stream is opened without truncation, so seeking to the end makes every call
         ' append.
         sw.BaseStream.Seek(0, SeekOrigin.End)
@@ -301,7 +301,7 @@ Public Module WorkingCode
         sFile = My.Application.Info.DirectoryPath
         ' Size limit in bytes for CheckLogfile. Once the log passes about 2 MB it is rolled
         ' over.
-        sLogSize = 2000000
+        iLogSize = 2000000
 
         ' Writes one line in the Configuration Manager log format. Each time part is padded to
         ' two digits, so hour 7 gives "07". Callers here pass Type 1 for progress, 2 for
@@ -316,7 +316,7 @@ Public Module WorkingCode
             "file=""" & sFile & """>")
 
         sw.Close()
-        Call CheckLogfile(sLogSize)
+        Call CheckLogfile(iLogSize)
     End Sub
 
     Private Sub CheckLogfile(ByVal logsize As Long)
@@ -415,7 +415,7 @@ Public Module WorkingCode
         Dim i As Integer
         Dim sCurrentLetter = ""
         Dim sCurrentWord As String = ""
-        Dim sSwitchFound As Boolean = False
+        Dim bSwitchFound As Boolean = False
         Dim bInfoFound As Boolean = False
 
         ' Stays False only if an exception occurs during the scan. A normal scan returns the
@@ -430,25 +430,25 @@ Public Module WorkingCode
                 sCurrentLetter = sProgramLine.Substring(i, 1)
                 'If this is the beginning of the Switch Flag and set the search to true (not inside the value being read)
                 If sCurrentLetter = "/" And bInfoFound = False Then
-                    sSwitchFound = True
+                    bSwitchFound = True
                     sCurrentWord = ""
-                ElseIf sCurrentLetter = """" And sSwitchFound = True Then
+                ElseIf sCurrentLetter = """" And bSwitchFound = True Then
 
                     'mark the search as false as we are passed the switch and into the attributes, 
                     'then if this is the switch we are after set record the information that follows
                     If sSwitch = sCurrentWord.ToUpper Then
-                        sSwitchFound = False
+                        bSwitchFound = False
                         bInfoFound = True
                         sCurrentWord = ""
                     Else
-                        sSwitchFound = False
+                        bSwitchFound = False
                         sCurrentWord = ""
                     End If
                 ElseIf sCurrentLetter = """" And bInfoFound = True Then
                     'This is the end of the Switch and progress no farther
                     ReadInfofromCommandLine = sCurrentWord
                     Exit Function
-                ElseIf sSwitchFound = True Or bInfoFound = True Then
+                ElseIf bSwitchFound = True Or bInfoFound = True Then
                     sCurrentWord = sCurrentWord & sCurrentLetter
                 End If
             Next
@@ -462,7 +462,6 @@ Public Module WorkingCode
              ByVal vstrDecryptionKey As String) As String
 
         Dim bytDataToBeDecrypted() As Byte
-        Dim bytTemp() As Byte
         ' Must match the IV in EncryptString128Bit byte for byte.
         Dim bytIV() As Byte = {121, 241, 10, 1, 132, 74, 11, 39, 255, 91, 45, 78, 14, 211, 22, 62}
         Dim objRijndaelManaged As RijndaelManaged = New RijndaelManaged
