@@ -256,7 +256,7 @@ Public Class ServiceCode
         ' write append instead of overwriting earlier lines.
         sw.BaseStream.Seek(0, SeekOrigin.End)
         Dim sComponent As String = My.Application.Info.AssemblyName
-        Dim sContext As String = "0"
+        Dim sThread As String = "0"
         Dim sFilePath As String = My.Application.Info.DirectoryPath
         Dim lLogSize As Long = 2000000
         'Keep the size under 2MB
@@ -266,7 +266,7 @@ Public Class ServiceCode
                        """ component=""" & sComponent & _
                        """ context=""" & "" & _
                        """ type=""" & Type & _
-                       """ thread=""" & sContext & _
+                       """ thread=""" & sThread & _
                        """ file=""" & sFilePath & """>")
         sw.Close()
         ' The size is checked after writing. The file can therefore go past 2,000,000 bytes by one
@@ -346,7 +346,7 @@ Public Class ServiceCode
         Dim sw As StreamWriter = New StreamWriter(fs)
         sw.BaseStream.Seek(0, SeekOrigin.End)
         Dim sComponent As String = My.Application.Info.AssemblyName
-        Dim sContext As String = System.Threading.Thread.CurrentThread.ToString()
+        Dim sThread As String = System.Threading.Thread.CurrentThread.ToString()
         Dim sFilePath As String = My.Application.Info.DirectoryPath
         Dim lLogSize As Long = 2000000
 
@@ -357,7 +357,7 @@ Public Class ServiceCode
                        """ component=""" & sComponent & _
                        """ context=""" & "" & _
                        """ type=""" & Type & _
-                       """ thread=""" & sContext & _
+                       """ thread=""" & sThread & _
                        """ file=""" & sFilePath & """>")
         sw.Close()
         CheckLogfile(lLogSize, fs.Name)
